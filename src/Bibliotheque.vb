@@ -1,0 +1,118 @@
+''' <summary>
+''' Lists the images of the configuration folder typed in chemin, and Cancel returns to the main
+''' window with that folder loaded.
+''' </summary>
+Public Class Bibliotheque
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+
+    End Sub
+
+    ''' <summary>
+    ''' Reads the type of image 1 from SolriRen.ini in the chemin folder. "T" is passed for
+    ''' the ImageType key.
+    ''' </summary>
+    Public Sub Bibliotheque_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+
+        'Chargement des images
+
+        Dim imagepp As String
+        Dim imageselectionport As String
+        Dim bitmap1 As Image
+        Dim Menu_General As New Menu_General
+        Dim i As Integer
+        i = 1
+        Dim imagetype As String
+        Dim NbImage As String
+        Dim typ As String
+
+        Call Get_Private_Profile_String("General", "NbImage", 77, NbImage, chemin.Text & "\SolriRen.ini") 'Récupéreation du nombre total d'images
+
+        Call Get_Private_Profile_String("Image" & Trim(Str(1)), "ImageType", "T", imagetype, chemin.Text & "\SolriRen.ini") 'Récupération du type d'images
+        ' Str puts a leading space before positive numbers, so an imagetype of "T" gives "T-
+        ' 1".
+        typ = Mid(imagetype, 1, 1) & "-" & Str(Len(imagetype)) 'Récupère le type d'images
+
+
+
+        imageselectionport = chemin.Text & "\" & 1 & "0.bmp"
+
+        ' Trim lets a padded " T" still count as a text image. Any other value loads the
+        ' button bitmap 1.bmp instead of Texte1.bmp.
+        If Trim(imagetype) = "T" Then
+
+            imagepp = chemin.Text & "\" & "Texte" & 1 & ".bmp" 'Image principale
+            ' Image.FromFile throws when the file is missing, and keeps the file open while
+            ' the image is in use.
+            bitmap1 = Image.FromFile(imagepp) 'chargement de l'image principale
+            ImageList1.Images.Add(bitmap1)
+            ListView1.Items.Add("1")
+        Else
+
+            imagepp = chemin.Text & "\" & 1 & ".bmp" 'Image principale
+            bitmap1 = Image.FromFile(imagepp) 'chargement de l'image principale
+            ImageList1.Images.Add(bitmap1)
+            ListView1.Items.Add("1")
+        End If
+
+    End Sub
+    ''' <summary>
+    ''' Re-enables the main window's controls and shows the images of the chemin folder.
+    ''' </summary>
+    Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
+        Dim Bibliotheque As New Bibliotheque
+
+        Dim Menu_General As New Menu_General
+        Dim texte As String
+        Dim fich As String
+        Dim newimage As String
+        texte = chemin.Text
+        ' For an ascenseur value of 3, this gives Texte3.bmp, and the preview is Texte3+.bmp.
+        fich = texte & "\" & "Texte" & Menu_General.ascenseur.Value & ".bmp"
+        newimage = texte & "\" & "Texte" & Menu_General.ascenseur.Value & "+.bmp"
+        Dim imageselection As String
+        imageselection = texte & "\" & "0.bmp"
+        Menu_General.ascensdown.Enabled = True
+        Menu_General.ascensup.Enabled = True
+        Menu_General.ascenseur.Enabled = True
+        Menu_General.newbuton.Enabled = True
+        Menu_General.editbuton.Enabled = True
+        Menu_General.downloadbuton.Enabled = True
+        Menu_General.downloadbutontot.Enabled = True
+        Menu_General.uploadbuton.Enabled = True
+        Menu_General.settingsbuton.Enabled = True
+
+        ' Only Texte<n>.bmp is checked, so Texte<n>+.bmp must also exist or FromFile throws.
+        ' Without Texte<n>.bmp, both boxes show 0.bmp.
+        If System.IO.File.Exists(fich) Then
+            Menu_General.chemindossier.Text = texte
+            Menu_General.ImagePrincipale.Image = Nothing
+            Menu_General.PictureBox1.Image = Nothing
+            Menu_General.ImagePrincipale.Image = Image.FromFile(newimage)
+            Menu_General.PictureBox1.Image = Image.FromFile(fich)
+            Menu_General.Etage.Text = "Image 01"
+        Else
+            Menu_General.chemindossier.Text = texte
+            Menu_General.ImagePrincipale.Image = Nothing
+            Menu_General.PictureBox1.Image = Nothing
+            Menu_General.ImagePrincipale.Image = Image.FromFile(imageselection)
+            Menu_General.PictureBox1.Image = Image.FromFile(imageselection)
+            Menu_General.Etage.Text = "Image 01"
+        End If
+
+
+        Dim paramètres As New paramètres
+        Me.Visible = False
+        Menu_General.Visible = True
+
+        Menu_General.Etage.Text = "Image 01"
+
+    End Sub
+End Class

@@ -1,0 +1,359 @@
+Imports VB = Microsoft.VisualBasic
+Imports System.IO
+Imports System.Drawing
+Imports System.Drawing.Imaging
+Partial Public Class replacefile
+    Inherits System.Windows.Forms.Form
+
+    Public Sub New()
+        MyBase.New()
+
+        'Cet appel est requis par le Concepteur Windows Form.
+        InitializeComponent()
+
+        'Ajoutez une initialisation quelconque après l'appel InitializeComponent()
+
+    End Sub
+
+    Private Sub remplacerfichier_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles remplacerfichier.Click
+        Dim fichiersourceASC, tt, fichierdestination, fichierdestination2, fichiersourceASCnom3 As String
+        Dim affaire1 As Menu_General
+        Dim cheminconfig As String
+        Dim cheminconfig2 As String
+        Dim configtemp As String
+        Dim taillevoulue As System.Drawing.Size
+        Dim Fichier_Dialog As OpenFileDialog
+        Dim Programfiles, Programfiles2, typeos, cheminprogramme As String
+        Programfiles = "Program Files"
+        Programfiles2 = "Program Files"
+        typeos = System.Environment.OSVersion.ToString
+        If Mid(typeos, 1, 24) = "Microsoft Windows NT 5.1" Then
+            cheminprogramme = Programfiles
+        Else
+            cheminprogramme = Programfiles2
+        End If
+        Fichier_Dialog = New OpenFileDialog()
+        affaire1 = New Menu_General
+        configtemp = affaire1.chemindossier.Text
+        ' Both OS branches give "Program Files", so the root is C:\Program
+        ' Files\MELBENOR\SolriRen\ on every system.
+        cheminconfig = "C:\" & cheminprogramme & "\MELBENOR\SolriRen\"
+        cheminconfig2 = "C:\" & cheminprogramme & "\MELBENOR\SolriRen\" & "New\"
+        ' With an empty path the warning is shown but the handler goes on. fichiersourceASC stays
+        ' Nothing, File.Exists returns False for it, and the "Pas d'image à importer" message
+        ' follows.
+        If ComboBox1.Text <> "" Then
+            fichiersourceASC = CType(ComboBox1.Text, String)
+        Else
+            MsgBox("Veuillez saisir un chemin valide SVP")
+        End If
+        fichiersourceASCnom3 = fichiersourceASC
+        tt = nomconfig.Text
+        'Suppression de l'image 64 à la destination 
+        fichierdestination = nomconfig.Text & "\" & asc.Text & ".bmp"
+        ' Each image has two files in folder nomconfig. With asc "3", the small one is "3.bmp" and
+        ' the large one "3+.bmp".
+        fichierdestination2 = nomconfig.Text & "\" & asc.Text & "+" & ".bmp"
+        If System.IO.File.Exists(fichiersourceASCnom3) Then
+            ' A bitmap loaded with FromFile keeps its file locked until it is released. Dropping
+            ' the image and forcing a collection lets Kill delete the old file and lets Save write
+            ' the new one.
+            affaire1.ImagePrincipale.Image = Nothing
+            System.GC.Collect()
+            If System.IO.File.Exists(fichierdestination2) Then
+                Attente(800)
+                Kill(fichierdestination2)
+            End If
+            Attente(100)
+            'copy source puis collage destination
+            'Copy de l'image 128 à la destination
+            taillevoulue.Height = 192
+            taillevoulue.Width = 384
+            ' The large file is 384 by 192 pixels and is written before the small one.
+            affaire1.ImagePrincipale.Image = Menu_General.RedimImage(System.Drawing.Bitmap.FromFile(fichiersourceASCnom3), taillevoulue)
+            affaire1.ImagePrincipale.Image.Save(fichierdestination2, System.Drawing.Imaging.ImageFormat.Bmp)
+            System.GC.Collect()
+            Attente(100)
+
+            ' Same release as above, for the small image, before its file is deleted.
+            affaire1.PictureBox1.Image = Nothing
+            System.GC.Collect()
+            If System.IO.File.Exists(fichierdestination) Then
+                Attente(800)
+                Kill(fichierdestination)
+            End If
+            Attente(100)
+            'copy source puis collage destination
+            taillevoulue.Height = 64
+            taillevoulue.Width = 128
+            ' The small file is 128 by 64 pixels, a third of each side of the large one.
+            affaire1.PictureBox1.Image = Menu_General.RedimImage(System.Drawing.Bitmap.FromFile(fichiersourceASCnom3), taillevoulue)
+            affaire1.PictureBox1.Image.Save(fichierdestination, System.Drawing.Imaging.ImageFormat.Bmp)
+            System.GC.Collect()
+            ' The updated images are shown in a fresh Menu_General. affaire1 above only holds the
+            ' resized images while they are saved.
+            Dim affaire2 As New Menu_General
+            Dim forma As String
+            forma = nomconfig.Text & "\" & "0.bmp"
+            affaire2.ascensdown.Enabled = True
+            affaire2.ascensup.Enabled = True
+            affaire2.ascenseur.Enabled = True
+            affaire2.newbuton.Enabled = True
+            affaire2.editbuton.Enabled = True
+            affaire2.downloadbuton.Enabled = True
+            affaire2.downloadbutontot.Enabled = True
+            affaire2.uploadbuton.Enabled = True
+            affaire2.uploadbutontot.Enabled = True
+            affaire2.importimage.Enabled = True
+            affaire2.settingsbuton.Enabled = True
+            If System.IO.File.Exists(fichierdestination) = True Then
+                affaire2.chemindossier.Text = nomconfig.Text
+                affaire2.Etage.Text = "Image 01"
+            Else
+                affaire2.chemindossier.Text = nomconfig.Text
+            End If
+            ' The dialog is hidden, not closed, before the new main window appears.
+            Me.Visible = False
+            affaire2.Visible = True
+            affaire2.Etage.Text = "Image 01"
+            ' The comparison is exact text, trailing backslash included. Only another folder has
+            ' its SolriRen.ini read.
+            If affaire2.chemindossier.Text <> "C:\" & cheminprogramme & "\MELBENOR\SolriRen\" Then
+                Dim imagetypeini As String
+                Dim imagetype As String
+                ' The section name is "Image" plus the lift value, without the leading space Str
+                ' adds: value 1 reads section "Image1". A missing key gives "T".
+                RVProc.Get_Private_Profile_String("Image" & Trim(Str(affaire2.ascenseur.Value)), "ImageType", "T", imagetypeini, affaire2.chemindossier.Text & "\SolriRen.ini")
+                imagetype = Mid(imagetypeini, 1, 1) & "-" & Str(Len(imagetypeini))
+                ' Only "B" selects the numbered bitmap files. Any other value, the default "T"
+                ' included, loads Texte1+.bmp and Texte1.bmp.
+                If Trim(imagetypeini) = "B" Then
+                    affaire2.CheckBox1.Checked = False
+                    ' 1.bmp is loaded only when 1+.bmp exists; otherwise 0.bmp is shown in both
+                    ' boxes.
+                    If System.IO.File.Exists(nomconfig.Text & "\" & "1+.bmp") Then
+                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1+.bmp")
+                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1.bmp")
+                    Else
+                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                    End If
+                Else
+                    affaire2.CheckBox1.Checked = True
+                    affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte" & "1" & "+" & ".bmp")
+                    affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte1.bmp")
+                End If
+            End If
+            affaire2.MenuItem9.Enabled = True
+            affaire2.MenuItem10.Enabled = True
+            affaire2.MenuItem4.Enabled = True
+            affaire2.MenuItem5.Enabled = True
+            affaire2.MenuItem11.Enabled = True
+            affaire2.echange.Visible = True
+            affaire2.imageinit.Visible = True
+            affaire2.Etage.Text = "Image 01"
+            affaire2.fleche3.Visible = False
+            Attente(800)
+            MsgBox("Fichier Image Remplacé")
+        Else
+            MsgBox("Pas d'image à importer")
+        End If
+    End Sub
+
+    Private Sub nerienfaire_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nerienfaire.Click
+        Dim img, img2, img3, valtypestartimini, valtypestartim As String
+
+        Dim affaire1 As Menu_General
+        Dim configtemp As String
+        Dim cheminconfig2 As String
+        Dim Programfiles, Programfiles2, typeos As String
+        Programfiles = "Program Files"
+        Programfiles2 = "Program Files"
+        typeos = System.Environment.OSVersion.ToString
+        If Mid(typeos, 1, 24) = "Microsoft Windows NT 5.1" Then
+            cheminconfig2 = Programfiles
+        Else
+            cheminconfig2 = Programfiles2
+        End If
+        affaire1 = New Menu_General
+        configtemp = nomconfig.Text
+        ' In the root configuration folder img and img3 stay Nothing, so the File.Exists test
+        ' below fails and 0.bmp is shown in both boxes.
+        If nomconfig.Text <> "C:\" & cheminconfig2 & "\MELBENOR\SolriRen\" Then
+            RVProc.Get_Private_Profile_String("Image" & Trim(Str(affaire1.ascenseur.Value)), "ImageType", "T", valtypestartimini, nomconfig.Text & "\SolriRen.ini")
+            valtypestartim = Mid(valtypestartimini, 1, 1) & "-" & Str(Len(valtypestartimini))
+            If Trim(valtypestartimini) = "B" Then
+                affaire1.CheckBox1.Checked = False
+                If System.IO.File.Exists(nomconfig.Text & "\" & "1+.bmp") Then
+                    ' Here the value is joined with &, which adds no space: value 2 gives "2+.bmp"
+                    ' and "2.bmp".
+                    img = configtemp & "\" & affaire1.ascenseur.Value & "+" & ".bmp"
+                    img3 = configtemp & "\" & affaire1.ascenseur.Value & ".bmp"
+                Else
+                    img = configtemp & "\" & "0" & ".bmp"
+                    img3 = configtemp & "\" & "0" & ".bmp"
+                End If
+            Else
+                affaire1.CheckBox1.Checked = True
+                img = configtemp & "\" & "Texte" & affaire1.ascenseur.Value & "+" & ".bmp"
+                img3 = configtemp & "\" & "Texte" & affaire1.ascenseur.Value & ".bmp"
+            End If
+        End If
+        img2 = configtemp & "\" & "0" & ".bmp"
+        affaire1.ascensdown.Enabled = True
+        affaire1.ascensup.Enabled = True
+        affaire1.ascenseur.Enabled = True
+        affaire1.newbuton.Enabled = True
+        affaire1.editbuton.Enabled = True
+        affaire1.downloadbuton.Enabled = True
+        affaire1.downloadbutontot.Enabled = True
+        affaire1.uploadbuton.Enabled = True
+        affaire1.uploadbutontot.Enabled = True
+        affaire1.importimage.Enabled = True
+        affaire1.settingsbuton.Enabled = True
+        ' Only the "+" file is tested; img3 is loaded without a check.
+        If System.IO.File.Exists(img) = True Then
+            affaire1.chemindossier.Text = configtemp
+            affaire1.ImagePrincipale.Image = Nothing
+            affaire1.PictureBox1.Image = Nothing
+            affaire1.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img3)
+            affaire1.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img)
+            affaire1.Etage.Text = "Image 01"
+        Else
+            affaire1.chemindossier.Text = configtemp
+            affaire1.ImagePrincipale.Image = Nothing
+            affaire1.PictureBox1.Image = Nothing
+            affaire1.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img2)
+            affaire1.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img2)
+            affaire1.Etage.Text = "Image 01"
+        End If
+        Me.Visible = False
+        affaire1.Visible = True
+        affaire1.Etage.Text = "Image 01"
+        affaire1.echange.Visible = True
+        affaire1.imageinit.Visible = True
+        affaire1.MenuItem9.Enabled = True
+        affaire1.MenuItem10.Enabled = True
+        affaire1.MenuItem4.Enabled = True
+        affaire1.MenuItem5.Enabled = True
+        affaire1.MenuItem11.Enabled = True
+    End Sub
+    Private Sub replacefile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        'ce code extrait permet d'extraire tous les noms de fichier contenu
+        'dans le répertoire c: et ses sous-répertoires
+        Dim sRepertoireARechercher As String = "C:\"
+        Dim oFichierInfo As FileInfo
+        Dim sType As String
+
+        Dim Entrées As String()
+
+        ' Rechercher tous les sous-dossiers
+        Entrées = System.IO.Directory.GetFileSystemEntries(sRepertoireARechercher)
+        ' Respecter toutes les sous-répertoires et les fichiers
+        Dim i As Integer
+        System.Console.WriteLine(Me.Name)
+        ' Only the top level of C:\ is listed. A folder's content is listed when that folder is
+        ' picked in the list.
+        For i = 0 To Entrées.GetUpperBound(0)
+            oFichierInfo = New FileInfo(Entrées(i))
+            '
+            ' Tester le type du fichier, uniquement pour les fichiers *.bmp et les dossiers
+            '
+            sType = oFichierInfo.Extension.ToString()
+            Select Case sType
+                Case ".bmp"
+                    ComboBox1.Items.Add(Entrées(i))
+                ' An empty extension is taken as a folder and gets a trailing backslash. A folder
+                ' whose name has a dot is skipped, and a file without an extension is listed as a
+                ' folder.
+                Case ""
+                    '
+                    ' Ajouter tous ces dossiers dans la liste
+                    '
+                    ComboBox1.Items.Add(Entrées(i) & "\")
+            End Select
+        Next
+
+    End Sub
+
+    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
+        'ce code extrait permet d'extraire tous les noms de fichier contenu
+        'dans le répertoire selectionné dans le ComboBox
+        Dim sRepertoireARechercher As String = ComboBox1.Text
+        Dim oFichierInfo As FileInfo
+        Dim sType As String
+        Dim Entrées As String()
+        ' Rechercher tous les sous-dossiers
+        If System.IO.Directory.Exists(sRepertoireARechercher) Then
+            Entrées = System.IO.Directory.GetFileSystemEntries(sRepertoireARechercher)
+            Dim chemin As String
+            chemin = ComboBox1.Text
+            ' Clearing the list drops the selected text, so the picked path is saved and written
+            ' back.
+            ComboBox1.Items.Clear()
+            ComboBox1.Text = chemin
+
+        Else
+            ' A picked file, or a typed path that is not a folder, stays in the box unchanged.
+            ' remplacerfichier reads that text as the source image.
+            ComboBox1.Text = sRepertoireARechercher
+            Exit Sub
+        End If
+
+
+        ' Respecter toutes les sous-répertoires et les fichiers
+        Dim i As Integer
+        System.Console.WriteLine(Me.Name)
+        For i = 0 To Entrées.GetUpperBound(0)
+            oFichierInfo = New FileInfo(Entrées(i))
+            '
+            ' Tester le type du fichier, uniquement pour les fichiers *.bmp et les dossiers
+            '
+            sType = oFichierInfo.Extension.ToString()
+            Select Case sType
+                Case ".bmp"
+                    ComboBox1.Items.Add(Entrées(i))
+                Case ""
+                    '
+                    ' Ajouter tous ces dossiers dans la liste
+                    '
+                    ComboBox1.Items.Add(Entrées(i) & "\")
+            End Select
+        Next
+        sRepertoireARechercher = ComboBox1.Text
+    End Sub
+    Private Sub racine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles racine.Click
+        ' Resets the browser to the top level of C:\.
+        ComboBox1.Items.Clear()
+        ComboBox1.Text = ""
+        Dim sRepertoireARechercher As String = "C:\"
+        Dim oFichierInfo As FileInfo
+
+
+        Dim sType As String
+        Dim Entrées As String()
+
+        ' Rechercher tous les sous-dossiers
+        Entrées = System.IO.Directory.GetFileSystemEntries(sRepertoireARechercher)
+        Dim i As Integer
+        System.Console.WriteLine(Me.Name)
+        For i = 0 To Entrées.GetUpperBound(0)
+            oFichierInfo = New FileInfo(Entrées(i))
+            '
+            ' Tester le type du fichier, uniquement pour les fichiers *.bmp et les dossiers
+            '
+            sType = oFichierInfo.Extension.ToString()
+            Select Case sType
+                Case ".bmp"
+                    ComboBox1.Items.Add(Entrées(i))
+                Case ""
+                    '
+                    ' Ajouter tous ces dossiers dans la liste
+                    '
+                    ComboBox1.Items.Add(Entrées(i) & "\")
+            End Select
+        Next
+
+
+    End Sub
+End Class
