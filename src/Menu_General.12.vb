@@ -163,6 +163,7 @@ Partial Public Class Menu_General
                 ' "B" frames are named by page number alone, and other frames get a "Texte"
                 ' prefix. The "+" file is the enlarged copy, so page 7 as text gives Texte7.bmp
                 ' and Texte7+.bmp.
+                RVProc.Get_Private_Profile_String("Image" & Trim(Str(i)), "ImageType", "T", typetrame, "C:\" + nom1 + "\MELBENOR\SolriRen\SolriRen.ini")
                 If Trim(typetrame) = "B" Then
                     cheminfich = "C:\" + nom1 + "\MELBENOR\SolriRen\" & nouveaudossier & "\" & i & ".bmp"
                     cheminfichimage = "C:\" + nom1 + "\MELBENOR\SolriRen\" & nouveaudossier & "\" & i & "+.bmp"

@@ -222,11 +222,15 @@ Partial Public Class Menu_General
 
     ''' <summary>
     ''' Shape tools draw once on release, from the anchor stored at mouse down to the release point.
-    ''' This handler never sets ThePen's color, so outlines keep whatever color it already has, for
-    ''' example white after the eraser. Filled shapes ignore ThePen and use a new black or white
-    ''' brush.
+    ''' Lines and outlines take the chosen ink, as the pencil does: black while editblack2 is shown,
+    ''' else white. Filled shapes ignore ThePen and use a new black or white brush.
     ''' </summary>
     Public Sub imageprincipale_Mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ImagePrincipale.MouseUp
+        If editblack2.Visible = True Then
+            ThePen.Color = Color.Black
+        Else
+            ThePen.Color = Color.White
+        End If
         'Draw a Line
         If editline2.Visible = True Then
             If ImagePrincipale.Capture Then

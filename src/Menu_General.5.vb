@@ -204,6 +204,8 @@ Partial Public Class Menu_General
     ''' button.
     ''' </summary>
     Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
 
         editpencil1.Visible = False
         editpencil2.Visible = True
@@ -228,6 +230,8 @@ Partial Public Class Menu_General
     ''' False and 1 as True.
     ''' </summary>
     Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
         editline1.Visible = 0
         editline2.Visible = 1
         editfilling1.Visible = 1
@@ -251,6 +255,8 @@ Partial Public Class Menu_General
     ''' Selects the empty circle tool under the same pairing rule.
     ''' </summary>
     Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
 
         editemptycircle1.Visible = False
         editemptycircle2.Visible = True
@@ -276,6 +282,8 @@ Partial Public Class Menu_General
     ''' Selects the full circle tool under the same pairing rule.
     ''' </summary>
     Private Sub MenuItem19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem19.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
         editfullcircle1.Visible = False
         editfullcircle2.Visible = True
         editemptycircle1.Visible = True
@@ -300,6 +308,8 @@ Partial Public Class Menu_General
     ''' Selects the empty rectangle tool under the same pairing rule.
     ''' </summary>
     Private Sub MenuItem20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem20.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
         editemptyrectangle1.Visible = False
         editemptyrectangle2.Visible = True
 
@@ -322,6 +332,8 @@ Partial Public Class Menu_General
     ''' Selects the full rectangle tool under the same pairing rule.
     ''' </summary>
     Private Sub MenuItem21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem21.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
         editfullrectangle1.Visible = False
         editfullrectangle2.Visible = True
         editemptyrectangle1.Visible = True
@@ -344,6 +356,8 @@ Partial Public Class Menu_General
     ''' Selects the filling tool under the same pairing rule.
     ''' </summary>
     Private Sub MenuItem22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem22.Click
+        editerase1.Visible = True
+        editerase2.Visible = False
         editfilling1.Visible = False
         editfilling2.Visible = True
         editpencil1.Visible = True

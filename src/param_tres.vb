@@ -136,6 +136,8 @@ Public Class paramètres
             Menu_General.chemindossier.Text = namepath
             Menu_General.ImagePrincipale.Image = Nothing
             Menu_General.PictureBox1.Image = Nothing
+            Menu_General.ImagePrincipale.Image = Image.FromFile(imagefond_otherfile)
+            Menu_General.PictureBox1.Image = Image.FromFile(imagefond)
         Else
             Menu_General.chemindossier.Text = namepath
             Menu_General.ImagePrincipale.Image = Nothing
@@ -573,6 +575,8 @@ Public Class paramètres
         If System.IO.File.Exists(imagefond) Then
             Menu_General.ImagePrincipale.Image = Nothing
             Menu_General.PictureBox1.Image = Nothing
+            Menu_General.ImagePrincipale.Image = Image.FromFile(imagefond_otherfile)
+            Menu_General.PictureBox1.Image = Image.FromFile(imagefond)
             Menu_General.Etage.Text = "Image 01" 'remise à la position initiale
             Menu_General.fleche3.Visible = False
         Else

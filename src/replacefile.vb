@@ -216,8 +216,8 @@ Partial Public Class replacefile
             affaire1.chemindossier.Text = configtemp
             affaire1.ImagePrincipale.Image = Nothing
             affaire1.PictureBox1.Image = Nothing
-            affaire1.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img3)
-            affaire1.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img)
+            affaire1.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img)
+            affaire1.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img3)
             affaire1.Etage.Text = "Image 01"
         Else
             affaire1.chemindossier.Text = configtemp
