@@ -46,4 +46,105 @@ Public Class DemarrageTests
         Sur(Sub() menu.Hide())
     End Sub
 
+    ''' <summary>Writes a black dot into a page file, so the test can tell which file is shown.</summary>
+    Private Shared Sub Marquer(ByVal fichier As String, ByVal x As Integer, ByVal y As Integer)
+        Dim image As Bitmap = LireImage(fichier)
+        image.SetPixel(x, y, Color.Black)
+        image.Save(fichier, Imaging.ImageFormat.Bmp)
+    End Sub
+
+    <Fact>
+    Public Sub OuvrirMontreLaConfigurationSurSaPremiereImage()
+        Dim dossier As String = NouvelleConfig("ouvrir1")
+        RVProc.Put_Private_Profile_String("Image1", "ImageType", "B", RacineWindows & "\ouvrir1\SolriRen.ini")
+        Marquer(Path.Combine(dossier, "1+.bmp"), 10, 20)
+        Dim depart As Menu_General = Sur(Function() New Menu_General)
+        Sur(Sub() depart.Show())
+        Cliquer(depart.MenuItem3)
+        Dim choix As configuration = Fenetre(Of configuration)()
+        Dim liste As String() = Sur(Function() choix.config.Items.Cast(Of String)().ToArray())
+        Dim choisi As String = liste.Single(Function(d) d.EndsWith("ouvrir1"))
+        Sur(Sub() choix.config.SelectedItem = choisi)
+        Cliquer(choix.OKbuton)
+        Dim menu As Menu_General = Fenetre(Of Menu_General)()
+        Assert.NotSame(depart, menu)
+        Assert.Equal("Image 01", menu.Etage.Text)
+        Assert.True(menu.editbuton.Enabled And menu.downloadbuton.Enabled And menu.ascenseur.Enabled)
+        Assert.True(Sur(Function() Sombre(CType(menu.ImagePrincipale.Image, Bitmap), 10, 20)))
+        Sur(Sub() menu.Hide())
+    End Sub
+
+    <Fact>
+    Public Sub NouveauCreeLaConfigurationPuisRenvoieUnNomExistantAReplacedirectory()
+        Dim dossier As String = Path.Combine(Racine, "nouveau1")
+        If Directory.Exists(dossier) Then Directory.Delete(dossier, True)
+        For fois As Integer = 1 To 2
+            Dim menu As Menu_General = Sur(Function() New Menu_General)
+            Sur(Sub() menu.Show())
+            Cliquer(menu.newbuton)
+            Dim creation As nouvconf = Fenetre(Of nouvconf)()
+            Sur(Sub() creation.nomconfig.Text = "nouveau1")
+            Cliquer(creation.Button1)
+            Attendre()
+        Next
+        Assert.Equal(112, Directory.GetFiles(dossier).Length)
+        Assert.Equal("B", Ini(RacineWindows & "\nouveau1\SolriRen.ini", "Image40", "ImageType"))
+        Assert.Contains("Dossier de configuration créé", Messages)
+        Dim remplacement As replacedirectory = Fenetre(Of replacedirectory)()
+        Assert.Equal("nouveau1", remplacement.nomconfig.Text)
+        Sur(Sub() remplacement.Hide())
+    End Sub
+
+    <Fact>
+    Public Sub LAscenseurChargeLaPageSelonSonType()
+        Dim dossier As String = NouvelleConfig("ascenseur1")
+        Marquer(Path.Combine(dossier, "40+.bmp"), 1, 1)
+        Marquer(Path.Combine(dossier, "Texte2+.bmp"), 2, 2)
+        Marquer(Path.Combine(dossier, "0.bmp"), 3, 3)
+        Dim menu As Menu_General = Ouvrir("ascenseur1")
+        Dim aller = Sub(page As Integer)
+                        Sur(Sub() menu.ascenseur.Value = page)
+                        Evenement(menu.ascenseur, "OnScroll", EventArgs.Empty)
+                    End Sub
+        aller(40)
+        Assert.Equal("Image 40", menu.Etage.Text)
+        Assert.False(menu.CheckBox1.Checked)
+        Assert.True(menu.ImagePrincipale.Visible And menu.editsave.Enabled)
+        Assert.True(Sur(Function() Sombre(CType(menu.ImagePrincipale.Image, Bitmap), 1, 1)))
+        aller(2)
+        Assert.Equal("Image 02", menu.Etage.Text)
+        Assert.True(menu.CheckBox1.Checked And menu.Textebox1.Visible)
+        Assert.False(menu.ImagePrincipale.Visible)
+        Assert.True(Sur(Function() Sombre(CType(menu.Textebox1.Image, Bitmap), 2, 2)))
+        aller(42)
+        Assert.True(Sur(Function() Sombre(CType(menu.Textebox1.Image, Bitmap), 3, 3)))
+        Assert.True(Sur(Function() Sombre(CType(menu.PictureBox1.Image, Bitmap), 3, 3)))
+        Sur(Sub() menu.Hide())
+    End Sub
+
+    <Fact>
+    Public Sub PoliceMontreEtEnregistreLaPoliceDuDossier()
+        NouvelleConfig("police1")
+        Dim menu As Menu_General = Ouvrir("police1")
+        Cliquer(menu.policebutton)
+        Dim police As Policeform = Fenetre(Of Policeform)()
+        Assert.Equal(RacineWindows & "\police1", police.Label.Text)
+        Assert.Equal("131", police.taillenormale.Text)
+        Assert.Equal("99", police.taille2tiers.Text)
+        Sur(Sub() police.taillenormale.Text = "120")
+        Cliquer(police.Okbutton)
+        Assert.Equal("120", Ini(RacineWindows & "\police1\SolriRen.ini", "Font", "taillenormale"))
+        Assert.Equal(RacineWindows & "\police1", Fenetre(Of Menu_General)().chemindossier.Text)
+        Sur(Sub() Fenetre(Of Menu_General)().Hide())
+    End Sub
+
+    <Fact>
+    Public Sub AideMontreLeRoleDeChaqueBouton()
+        Dim menu As Menu_General = Sur(Function() New Menu_General)
+        Sur(Sub() menu.Show())
+        Cliquer(menu.helpbuton)
+        Assert.Contains(Messages, Function(m) m.Contains("Nouveau") And m.Contains("Visualiser image depuis LCD"))
+        Sur(Sub() menu.Hide())
+    End Sub
+
 End Class
