@@ -157,4 +157,118 @@ Partial Public Class Menu_General
         ChargerPage()
     End Sub
 
+    ''' <summary>
+    ''' Reads page ascenseur.Value from the display with the exchange of uploadbutontot_Click and
+    ''' shows it as the current page: PictureBox1 the 128x64 picture, ImagePrincipale (Textebox1
+    ''' on a text page) its 3x copy. No file is written: editsave saves it.
+    ''' </summary>
+    Private Sub uploadbuton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles uploadbuton.Click, MenuItem5.Click
+        Dim page, reponse As String
+        Dim bande, x, y, octet As Integer
+        Dim petite As New Bitmap(128, 64)
+        Dim grande As New Bitmap(384, 192)
+        ControlesTransfert(False)
+        For Each outil As Control In New Control() {editsave, editerase1, editfilling1, editblack1, editwhite1, editpencil1,
+                editline1, editemptyrectangle1, editfullrectangle1, editemptycircle1, editfullcircle1}
+            outil.Visible = False
+        Next
+        page = Format(ascenseur.Value, "00")
+        If port.Text = "COM1" Then
+            PortSelectionné = 1
+        ElseIf port.Text = "COM2" Then
+            PortSelectionné = 2
+        ElseIf port.Text = "COM3" Then
+            PortSelectionné = 3
+        ElseIf port.Text = "COM4" Then
+            PortSelectionné = 4
+        End If
+        Try
+            MSComm2.CommPort = PortSelectionné
+            MSComm2.Settings = "38400,N,8,1"
+            MSComm2.RThreshold = 1
+        Catch ex As Exception
+        End Try
+        Try
+            MSComm2.PortOpen = True
+            reponse = Echanger("connect", 10)
+            If reponse Is Nothing Then
+                MsgBox("Veuillez vérifier que le port sélectionné est disponible")
+            ElseIf reponse <> "connect" & vbCr Then
+                MsgBox("Vérifier que le câble série soit bien branché")
+            Else
+                reponse = Echanger("trame__" & page & "r00", 100)
+                If reponse IsNot Nothing AndAlso reponse <> "trame__" & ascenseur.Value & "r00" & vbCr And reponse <> "trame__" & page & "r00" & vbCr Then
+                    MsgBox("problème de communication")
+                End If
+                ' Band K holds rows 8(K-1) to 8K-1: one byte per column, bit 0 the top row.
+                For bande = 1 To 8
+                    If reponse Is Nothing Then Exit For
+                    reponse = Echanger("trame__" & page & "r" & bande & "0", 100)
+                    For x = 0 To 127
+                        octet = RVProc.HexStrToInt(Mid(reponse, 13 + 2 * x, 2))
+                        For y = 0 To 7
+                            If (octet And CInt(2 ^ y)) <> 0 Then
+                                petite.SetPixel(x, 8 * (bande - 1) + y, Color.Black)
+                            Else
+                                petite.SetPixel(x, 8 * (bande - 1) + y, Color.White)
+                            End If
+                        Next
+                    Next
+                Next
+                If reponse IsNot Nothing Then reponse = Echanger("disconn", 100)
+                If reponse Is Nothing Then
+                    MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
+                Else
+                    If reponse <> "disconn" & vbCr Then MsgBox("Problème de déconnexion")
+                    ' Each pixel becomes a 3x3 block of the big picture.
+                    For x = 0 To 383
+                        For y = 0 To 191
+                            grande.SetPixel(x, y, petite.GetPixel(x \ 3, y \ 3))
+                        Next
+                    Next
+                    PictureBox1.Image = petite
+                    If CheckBox1.Checked Then
+                        Textebox1.Text = ""
+                        Textebox1.Image = grande
+                    Else
+                        ImagePrincipale.Image = grande
+                    End If
+                End If
+            End If
+        Catch ex As Exception
+            MsgBox("Veuillez vérifier que le port sélectionné est disponible")
+        End Try
+        MSComm2.PortOpen = False
+        ControlesTransfert(True)
+    End Sub
+
+    ''' <summary>
+    ''' Sends commande and gathers the reply up to its CR, as the transfers do; Nothing once more
+    ''' than limite seconds have passed.
+    ''' </summary>
+    Private Function Echanger(ByVal commande As String, ByVal limite As Integer) As String
+        Dim reponse As String = ""
+        Dim debut As Date = Now
+        MSComm2.Output = commande
+        Do
+            Application.DoEvents()
+            reponse = reponse + MSComm2.Input
+            If InStr(reponse, vbCr) Then Return reponse
+        Loop Until DateDiff(DateInterval.Second, debut, Now) > limite
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Disables, then enables again, what the transfers disable while DoEvents runs.
+    ''' </summary>
+    Private Sub ControlesTransfert(ByVal actif As Boolean)
+        For Each bouton As Control In New Control() {downloadbuton, downloadbutontot, uploadbuton, uploadbutontot, importimage,
+                openbuton, newbuton, editbuton, exitbuton, settingsbuton, policebutton, echange, ascenseur, ascensup, ascensdown}
+            bouton.Enabled = actif
+        Next
+        For Each menu As MenuItem In New MenuItem() {MenuItem1, MenuItem8, MenuItem13}
+            menu.Enabled = actif
+        Next
+    End Sub
+
 End Class

@@ -1,0 +1,210 @@
+Imports System.IO
+Imports SolriRen
+
+''' <summary>
+''' The display stand-in on the other end of a socat pty pair whose first end is COM1 in the
+''' install root, with the lines it prints for each command.
+''' </summary>
+Public Class LiaisonAfficheur
+    Implements IDisposable
+
+    Private ReadOnly socat, afficheur As Process
+    Private ReadOnly lignes As New List(Of String)
+
+    Public Sub New()
+        socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=COM1 pty,raw,echo=0,link=LCD") With {.WorkingDirectory = Racine, .UseShellExecute = False})
+        While Not File.Exists(Path.Combine(Racine, "LCD"))
+            Threading.Thread.Sleep(50)
+        End While
+        Dim lancement As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Afficheur.exe") & """ LCD") With {
+            .WorkingDirectory = Racine, .UseShellExecute = False, .RedirectStandardOutput = True}
+        afficheur = Process.Start(lancement)
+        AddHandler afficheur.OutputDataReceived, Sub(s, e)
+                                                     SyncLock lignes
+                                                         If e.Data IsNot Nothing Then lignes.Add(e.Data)
+                                                     End SyncLock
+                                                 End Sub
+        afficheur.BeginOutputReadLine()
+    End Sub
+
+    ''' <summary>The lines printed since the last call.</summary>
+    Public Function Lire() As List(Of String)
+        Threading.Thread.Sleep(200)
+        SyncLock lignes
+            Dim copie As New List(Of String)(lignes)
+            lignes.Clear()
+            Return copie
+        End SyncLock
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        afficheur.Kill()
+        socat.Kill()
+    End Sub
+
+End Class
+
+''' <summary>The transfers with the display, through the main window.</summary>
+Public Class AfficheurTests
+    Implements IClassFixture(Of LiaisonAfficheur)
+
+    Private ReadOnly liaison As LiaisonAfficheur
+
+    Public Sub New(ByVal liaison As LiaisonAfficheur)
+        Me.liaison = liaison
+    End Sub
+
+    ''' <summary>Sets pixels of a 128x64 page file to black.</summary>
+    Private Shared Sub Dessiner(ByVal fichier As String, ParamArray points As Point())
+        Dim image As Bitmap = LireImage(fichier)
+        For Each p As Point In points
+            image.SetPixel(p.X, p.Y, Color.Black)
+        Next
+        image.Save(fichier, Imaging.ImageFormat.Bmp)
+    End Sub
+
+    ''' <summary>The hex of a band with the given columns set to the given bytes.</summary>
+    Private Shared Function Bande(ParamArray colonnes As Integer()) As String
+        Dim hexa(127) As String
+        For x As Integer = 0 To 127
+            hexa(x) = "00"
+        Next
+        For i As Integer = 0 To colonnes.Length - 1 Step 2
+            hexa(colonnes(i)) = colonnes(i + 1).ToString("X2")
+        Next
+        Return String.Concat(hexa)
+    End Function
+
+    Private Shared Function Config(ByVal nom As String, ParamArray pagesB As Integer()) As String
+        Dim dossier As String = NouvelleConfig(nom)
+        For Each page As Integer In pagesB
+            RVProc.Put_Private_Profile_String("Image" & page, "ImageType", "B", RacineWindows & "\" & nom & "\SolriRen.ini")
+        Next
+        Return dossier
+    End Function
+
+    Private Shared Sub Aller(ByVal menu As Menu_General, ByVal page As Integer)
+        Sur(Sub() menu.ascenseur.Value = page)
+        Evenement(menu.ascenseur, "OnScroll", EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub EnvoyerLaPageTransmetSesHuitBandes()
+        Dim dossier As String = Config("envoi1", 1)
+        Dessiner(Path.Combine(dossier, "1.bmp"), New Point(0, 0), New Point(5, 3), New Point(10, 9), New Point(7, 62))
+        Dim menu As Menu_General = Ouvrir("envoi1")
+        liaison.Lire()
+        For Each envoi As Action In {Sub() menu.downloadbuton.PerformClick(), Sub() menu.MenuItem10.PerformClick()}
+            Sur(envoi)
+            Dim lignes As List(Of String) = liaison.Lire()
+            Assert.Equal({"connect", "trame__01w00"}, lignes.Take(2))
+            Assert.Contains("trame__01w10 " & Bande(0, 1, 5, 8), lignes)
+            Assert.Contains("trame__01w20 " & Bande(10, 2), lignes)
+            Assert.Contains("trame__01w80 " & Bande(7, 64), lignes)
+            Assert.Equal("disconn", lignes.Last())
+            Assert.Contains("Traitement terminé", Messages)
+            Assert.True(menu.downloadbuton.Enabled)
+        Next
+        Sur(Sub() menu.Hide())
+    End Sub
+
+    <Fact>
+    Public Sub EnvoyerToutTransmetChaquePageQuiADesFichiersSelonSonType()
+        Dim dossier As String = Config("tout1")
+        For Each fichier As String In Directory.GetFiles(dossier, "*.bmp")
+            If Not {"0.bmp", "1.bmp", "1+.bmp", "Texte1.bmp", "Texte1+.bmp", "40.bmp", "40+.bmp"}.Contains(Path.GetFileName(fichier)) Then File.Delete(fichier)
+        Next
+        Dessiner(Path.Combine(dossier, "Texte1.bmp"), New Point(2, 0))
+        Dessiner(Path.Combine(dossier, "1.bmp"), New Point(4, 0))
+        Dessiner(Path.Combine(dossier, "40.bmp"), New Point(3, 0))
+        Dim menu As Menu_General = Ouvrir("tout1")
+        liaison.Lire()
+        For Each envoi As Action In {Sub() menu.downloadbutontot.PerformClick(), Sub() menu.MenuItem4.PerformClick()}
+            Sur(envoi)
+            Dim lignes As List(Of String) = liaison.Lire()
+            Assert.Contains("trame__01w10 " & Bande(2, 1), lignes)
+            Assert.Contains("trame__40w10 " & Bande(3, 1), lignes)
+            Assert.Equal(2, lignes.Where(Function(l) l.EndsWith("w00")).Count())
+        Next
+        Sur(Sub() menu.Hide())
+    End Sub
+
+    <Fact>
+    Public Sub LireToutRecopieLesPagesDeLAfficheurDansUnNouveauDossier()
+        Dim dossier As String = Config("source1", 40)
+        Dessiner(Path.Combine(dossier, "40.bmp"), New Point(12, 5), New Point(100, 60))
+        Dessiner(Path.Combine(dossier, "Texte2.bmp"), New Point(1, 1))
+        Dim menu As Menu_General = Ouvrir("source1")
+        Aller(menu, 40)
+        Cliquer(menu.downloadbuton)
+        Aller(menu, 2)
+        Cliquer(menu.downloadbuton)
+        Dim lu As String = Path.Combine(Racine, "lu1")
+        If Directory.Exists(lu) Then Directory.Delete(lu, True)
+        Saisie = "lu1"
+        Cliquer(menu.uploadbutontot)
+        Dim petite As Bitmap = LireImage(Path.Combine(lu, "40.bmp"))
+        Dim grande As Bitmap = LireImage(Path.Combine(lu, "40+.bmp"))
+        Assert.True(Sombre(petite, 12, 5) And Sombre(petite, 100, 60))
+        Assert.False(Sombre(petite, 13, 5))
+        Assert.True(Sombre(grande, 37, 16))
+        Assert.True(Sombre(LireImage(Path.Combine(lu, "Texte2.bmp")), 1, 1))
+        Assert.True(File.Exists(Path.Combine(lu, "SolriRen.ini")))
+        ' A name that exists goes to remplacerrepertoire2; Non opens the folder as it is.
+        Cliquer(Fenetre(Of Menu_General)().uploadbutontot)
+        Dim remplacement As remplacerrepertoire2 = Fenetre(Of remplacerrepertoire2)()
+        Assert.Equal(RacineWindows & "\lu1", remplacement.nomconfig2.Text)
+        Cliquer(remplacement.Cancelbutton2)
+        Assert.Equal(RacineWindows & "\lu1", Fenetre(Of Menu_General)().chemindossier.Text)
+        ' Oui reads the display into it again.
+        File.Delete(Path.Combine(lu, "40.bmp"))
+        Cliquer(Fenetre(Of Menu_General)().uploadbutontot)
+        Cliquer(Fenetre(Of remplacerrepertoire2)().OkButton)
+        Assert.True(Sombre(LireImage(Path.Combine(lu, "40.bmp")), 12, 5))
+        Sur(Sub() Fenetre(Of Menu_General)().Hide())
+    End Sub
+
+    <Fact>
+    Public Sub VisualiserMontreLaPageDeLAfficheurSansToucherAuxFichiers()
+        Dim dossier As String = Config("voir1", 41)
+        Dessiner(Path.Combine(dossier, "41.bmp"), New Point(20, 30))
+        Dim menu As Menu_General = Ouvrir("voir1")
+        Aller(menu, 41)
+        Cliquer(menu.downloadbuton)
+        File.Copy(Path.Combine(Racine, "New", "41.bmp"), Path.Combine(dossier, "41.bmp"), True)
+        Dim avant As Byte() = File.ReadAllBytes(Path.Combine(dossier, "41.bmp"))
+        Aller(menu, 41)
+        Cliquer(menu.uploadbuton)
+        Assert.True(Sur(Function() Sombre(CType(menu.PictureBox1.Image, Bitmap), 20, 30)))
+        Assert.True(Sur(Function() Sombre(CType(menu.ImagePrincipale.Image, Bitmap), 61, 91)))
+        Assert.False(Sur(Function() Sombre(CType(menu.ImagePrincipale.Image, Bitmap), 70, 91)))
+        Assert.Equal(avant, File.ReadAllBytes(Path.Combine(dossier, "41.bmp")))
+        Assert.True(menu.uploadbuton.Enabled And menu.ascenseur.Enabled)
+        Sur(Sub() menu.Hide())
+    End Sub
+
+    <Fact>
+    Public Sub LesParametresSontEnvoyesAAfficheur()
+        Config("param1")
+        Dim menu As Menu_General = Ouvrir("param1")
+        liaison.Lire()
+        Cliquer(menu.settingsbuton)
+        Cliquer(Fenetre(Of paramètres)().OKPORT)
+        Assert.Equal({"connect", "control00w00 22961E000005000500"}, liaison.Lire())
+        Assert.Contains("Paramètres enregistrés dans l'afficheur LCD", Messages)
+        Sur(Sub() Fenetre(Of Menu_General)().Hide())
+    End Sub
+
+    <Fact>
+    Public Sub SansPortLEnvoiLeDitEtRendLesBoutons()
+        Config("sansport1", 1)
+        RVProc.Put_Private_Profile_String("communication", "port", "COM2", RacineWindows & "\sansport1\SolriRen.ini")
+        Dim menu As Menu_General = Ouvrir("sansport1")
+        Messages.Clear()
+        Cliquer(menu.downloadbuton)
+        Assert.Contains("Veuillez vérifier que le port sélectionné est disponible", Messages)
+        Assert.True(menu.downloadbuton.Enabled And menu.openbuton.Enabled)
+        Sur(Sub() menu.Hide())
+    End Sub
+
+End Class
