@@ -75,19 +75,6 @@ Public Class AfficheurTests
         Return String.Concat(hexa)
     End Function
 
-    Private Shared Function Config(ByVal nom As String, ParamArray pagesB As Integer()) As String
-        Dim dossier As String = NouvelleConfig(nom)
-        For Each page As Integer In pagesB
-            RVProc.Put_Private_Profile_String("Image" & page, "ImageType", "B", RacineWindows & "\" & nom & "\SolriRen.ini")
-        Next
-        Return dossier
-    End Function
-
-    Private Shared Sub Aller(ByVal menu As Menu_General, ByVal page As Integer)
-        Sur(Sub() menu.ascenseur.Value = page)
-        Evenement(menu.ascenseur, "OnScroll", EventArgs.Empty)
-    End Sub
-
     <Fact>
     Public Sub EnvoyerLaPageTransmetSesHuitBandes()
         Dim dossier As String = Config("envoi1", 1)

@@ -62,6 +62,15 @@ Public Module Ecran
         Return dossier
     End Function
 
+    ''' <summary>A configuration from the template whose given pages are bitmap pages.</summary>
+    Public Function Config(ByVal nom As String, ParamArray pagesB As Integer()) As String
+        Dim dossier As String = NouvelleConfig(nom)
+        For Each page As Integer In pagesB
+            SolriRen.RVProc.Put_Private_Profile_String("Image" & page, "ImageType", "B", RacineWindows & "\" & nom & "\SolriRen.ini")
+        Next
+        Return dossier
+    End Function
+
     ''' <summary>Runs action on the windows' thread and waits for it.</summary>
     Public Sub Sur(ByVal action As Action)
         porteur.Invoke(action)
@@ -81,6 +90,13 @@ Public Module Ecran
     Public Function Fenetre(Of T As Form)() As T
         Return Sur(Function() Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) f.Visible))
     End Function
+
+    ''' <summary>Moves the trackbar to a page, as the user drags it.</summary>
+    Public Sub Aller(ByVal menu As SolriRen.Menu_General, ByVal page As Integer)
+        Sur(Sub() menu.ascenseur.Value = page)
+        Evenement(menu.ascenseur, "OnScroll", EventArgs.Empty)
+        Attendre()
+    End Sub
 
     Public Sub Cliquer(ByVal bouton As Button)
         Sur(Sub() bouton.PerformClick())

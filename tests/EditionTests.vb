@@ -6,20 +6,11 @@ Public Class EditionTests
 
     ''' <summary>A configuration opened on page 1, with the given pages made bitmap pages.</summary>
     Private Shared Function Edition(ByVal nom As String, ParamArray pagesB As Integer()) As Menu_General
-        NouvelleConfig(nom)
-        For Each page As Integer In pagesB
-            RVProc.Put_Private_Profile_String("Image" & page, "ImageType", "B", RacineWindows & "\" & nom & "\SolriRen.ini")
-        Next
+        Config(nom, pagesB)
         Dim menu As Menu_General = Ouvrir(nom)
         Cliquer(menu.editbuton)
         Return menu
     End Function
-
-    Private Shared Sub Aller(ByVal menu As Menu_General, ByVal page As Integer)
-        Sur(Sub() menu.ascenseur.Value = page)
-        Evenement(menu.ascenseur, "OnScroll", EventArgs.Empty)
-        Attendre()
-    End Sub
 
     Private Shared Sub Sauver(ByVal menu As Menu_General)
         Attendre()
@@ -81,10 +72,9 @@ Public Class EditionTests
 
     <Fact>
     Public Sub UnePageTexteEcritSonTypeSonTexteEtSesFichiers()
-        NouvelleConfig("texte1")
+        Config("texte1", 1)
         ' CERVFONT, the display's font, is not here: its stand-in at 131 is taller than the page.
         RVProc.Put_Private_Profile_String("Font", "taillenormale", "100", RacineWindows & "\texte1\SolriRen.ini")
-        RVProc.Put_Private_Profile_String("Image1", "ImageType", "B", RacineWindows & "\texte1\SolriRen.ini")
         Dim menu As Menu_General = Ouvrir("texte1")
         Cliquer(menu.editbuton)
         Sur(Sub() menu.CheckBox1.Checked = True)

@@ -4,14 +4,6 @@ Imports SolriRen
 ''' <summary>Import, library, font and the replacement of a configuration.</summary>
 Public Class FenetresTests
 
-    Private Shared Function Config(ByVal nom As String, ParamArray pagesB As Integer()) As String
-        Dim dossier As String = NouvelleConfig(nom)
-        For Each page As Integer In pagesB
-            RVProc.Put_Private_Profile_String("Image" & page, "ImageType", "B", RacineWindows & "\" & nom & "\SolriRen.ini")
-        Next
-        Return dossier
-    End Function
-
     <Fact>
     Public Sub ImporterRemplaceLaPageParUnBmpChoisiALaRacine()
         Dim dossier As String = Config("import1", 1)
