@@ -113,6 +113,7 @@ Public Class Bibliotheque
         Menu_General.Visible = True
 
         Menu_General.Etage.Text = "Image 01"
+        Menu_General.fleche3.Visible = False
 
     End Sub
 End Class

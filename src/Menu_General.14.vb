@@ -147,6 +147,8 @@ Partial Public Class Menu_General
     End Sub
 
     Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click
+        ' The Edit menu is closed first, so that the screen capture does not save it.
+        Application.DoEvents()
         editsave_Click(sender, e)
     End Sub
 

@@ -887,6 +887,7 @@ Partial Public Class Menu_General
         'Menu_General
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.Menu = Me.MainMenu1
         Me.ClientSize = New System.Drawing.Size(600, 393)
         Me.ControlBox = False
         Me.Controls.Add(Me.fleche3)
@@ -954,7 +955,6 @@ Partial Public Class Menu_General
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.deuxtiers)
         Me.Controls.Add(Me.editerase2)
-        Me.Menu = Me.MainMenu1
         Me.Name = "Menu_General"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "SolriRen 4.03b FR"

@@ -48,6 +48,8 @@ Public Class configuration
 
         ' With no subfolders the upper bound is -1 and nothing is added.
         For i = 0 To temp.GetUpperBound(0)
+            ' Under Mono the entries come as "...\SolriRen\/name": give them their Windows form.
+            temp(i) = Replace(temp(i), "\/", "\")
             If Not temp(i) = "C:\" & chem & "\MELBENOR\SolriRen\help" And Not temp(i) = "C:\" & chem & "\MELBENOR\SolriRen\obj" And Not temp(i) = "C:\" & chem & "\MELBENOR\SolriRen\Images" And Not temp(i) = "C:\" & chem & "\MELBENOR\SolriRen\obj" And Not temp(i) = "C:\" & chem & "\MELBENOR\SolriRen\New" And Not temp(i) = "C:\" & chem & "\MELBENOR\SolriRen\Web References" Then config.Items.Add(temp(i))
         Next i
     End Sub

@@ -204,7 +204,7 @@ Public Class paramètres
             Call Put_Private_Profile_String("communication", "alttrame40", "true", namepath + "\SolriRen.ini")
         End If
 
-        ' OK stays disabled during the exchange. It is enabled again on every failure path and by
+        ' OK stays disabled during the exchange. It is enabled again on every failure of the exchange and by
         ' any change to a field or radio button.
         OKPORT.Enabled = False
 
@@ -221,6 +221,7 @@ Public Class paramètres
             End If
         Else
             MsgBox("Veuillez corriger le contraste SVP (24-48)")
+            Exit Sub
         End If
         ' The backlight value must fit in one byte of two hex digits. For example, 150 gives "96"
         ' and 7 gives "07".
@@ -232,6 +233,7 @@ Public Class paramètres
             End If
         Else
             MsgBox("Veuillez corriger le backlight SVP (1-255)")
+            Exit Sub
         End If
         If tpsscroll.Text > 0 And tpsscroll.Text < 256 Then
             If Hex(tpsscroll.Text).Length = 2 Then
@@ -241,6 +243,7 @@ Public Class paramètres
             End If
         Else
             MsgBox("Veuillez corriger le temps de scroll SVP (1-255)")
+            Exit Sub
         End If
 
         ' Each on/off flag takes exactly one character in the frame, "1" or "0".
@@ -270,6 +273,7 @@ Public Class paramètres
             End If
         Else
             MsgBox("Veuillez corriger le délai entre 2 affichages SVP (2-300)")
+            Exit Sub
         End If
 
         ' The period uses the same four-digit padding as the delay. For example, 120 gives "0078".
@@ -285,6 +289,7 @@ Public Class paramètres
             End If
         Else
             MsgBox("Veuillez corriger la période de déclenchement SVP (2-300)")
+            Exit Sub
         End If
 
         If NUMETCHECK.Checked Then

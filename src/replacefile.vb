@@ -237,6 +237,7 @@ Partial Public Class replacefile
         affaire1.MenuItem4.Enabled = True
         affaire1.MenuItem5.Enabled = True
         affaire1.MenuItem11.Enabled = True
+        affaire1.fleche3.Visible = False
     End Sub
     Private Sub replacefile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'ce code extrait permet d'extraire tous les noms de fichier contenu

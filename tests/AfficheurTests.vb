@@ -199,7 +199,11 @@ Public Class AfficheurTests
         Sur(Sub() Fenetre(Of paramètres)().contraste.Text = "10")
         Cliquer(Fenetre(Of paramètres)().OKPORT)
         Assert.Contains("Veuillez corriger le contraste SVP (24-48)", Messages)
-        liaison.Lire()
+        Assert.Empty(liaison.Lire())
+        Assert.True(Fenetre(Of paramètres)().Visible)
+        Sur(Sub() Fenetre(Of paramètres)().contraste.Text = "40")
+        Cliquer(Fenetre(Of paramètres)().OKPORT)
+        Assert.Equal({"connect", "control00w00 28C81E000005000500"}, liaison.Lire())
         Sur(Sub() Fenetre(Of Menu_General)().Hide())
     End Sub
 

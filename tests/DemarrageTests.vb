@@ -14,6 +14,7 @@ Public Class DemarrageTests
         Assert.False(menu.editbuton.Enabled Or menu.downloadbuton.Enabled Or menu.ascenseur.Enabled Or menu.settingsbuton.Enabled)
         Assert.False(menu.editsave.Visible)
         Assert.Equal(New Size(384, 192), menu.ImagePrincipale.Size)
+        Assert.Equal(New Size(600, 393), menu.ClientSize)
         Sur(Sub() menu.Hide())
     End Sub
 
@@ -62,8 +63,9 @@ Public Class DemarrageTests
         Cliquer(depart.MenuItem3)
         Dim choix As configuration = Fenetre(Of configuration)()
         Dim liste As String() = Sur(Function() choix.config.Items.Cast(Of String)().ToArray())
-        Dim choisi As String = liste.Single(Function(d) d.EndsWith("ouvrir1"))
-        Sur(Sub() choix.config.SelectedItem = choisi)
+        Dim dossiers = Directory.GetDirectories(Racine).Select(Function(d) RacineWindows & "\" & Path.GetFileName(d)).Where(Function(d) Not d.EndsWith("\New"))
+        Assert.Equal(dossiers.OrderBy(Function(d) d), liste.OrderBy(Function(d) d))
+        Sur(Sub() choix.config.SelectedItem = RacineWindows & "\ouvrir1")
         Cliquer(choix.OKbuton)
         Dim menu As Menu_General = Fenetre(Of Menu_General)()
         Assert.NotSame(depart, menu)

@@ -59,6 +59,26 @@ Public Class EditionTests
     End Sub
 
     <Fact>
+    Public Sub UnePageBmp24BitsGardeSonDessinALaSauvegarde()
+        Dim dossier As String = Config("bmp24", 1)
+        Using page As New Bitmap(384, 192, Imaging.PixelFormat.Format24bppRgb), g As Graphics = Graphics.FromImage(page)
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Black, 10, 10, 150, 100)
+            page.Save(Path.Combine(dossier, "1+.bmp"), Imaging.ImageFormat.Bmp)
+        End Using
+        Dim menu As Menu_General = Ouvrir("bmp24")
+        Cliquer(menu.editbuton)
+        Cliquer(menu.editblack1)
+        Cliquer(menu.editfullrectangle1)
+        Glisser(menu.ImagePrincipale, 250, 120, 330, 170)
+        Sauver(menu)
+        Dim grande As Bitmap = LireImage(Path.Combine(dossier, "1+.bmp"))
+        Assert.True(Sombre(grande, 60, 60) And Sombre(grande, 300, 150))
+        Assert.False(Sombre(grande, 200, 60))
+        Sur(Sub() menu.Hide())
+    End Sub
+
+    <Fact>
     Public Sub AnnulerOteCeQuiNEstPasSauve()
         Dim menu As Menu_General = Edition("annuler1", 1)
         Cliquer(menu.editblack1)

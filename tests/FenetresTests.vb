@@ -6,7 +6,7 @@ Public Class FenetresTests
 
     <Fact>
     Public Sub ImporterRemplaceLaPageParUnBmpChoisiALaRacine()
-        Dim dossier As String = Config("import1", 1)
+        Dim dossier As String = Config("import1", 40)
         Dim source As New Bitmap(200, 100)
         Using g As Graphics = Graphics.FromImage(source)
             g.Clear(Color.White)
@@ -15,6 +15,7 @@ Public Class FenetresTests
         source.Save(Path.Combine(Environment.GetEnvironmentVariable("DRIVE_C"), "source.bmp"), Imaging.ImageFormat.Bmp)
         For Each reponse As String In {"Non", "Oui"}
             Dim menu As Menu_General = Ouvrir("import1")
+            Aller(menu, 40)
             Cliquer(menu.importimage)
             Dim import As replacefile = Fenetre(Of replacefile)()
             Dim entrees As String() = Sur(Function() import.ComboBox1.Items.Cast(Of String)().ToArray())
@@ -23,13 +24,15 @@ Public Class FenetresTests
             If reponse = "Non" Then
                 Cliquer(import.nerienfaire)
                 Dim retour As Menu_General = Fenetre(Of Menu_General)()
-                Assert.Equal(New Size(384, 192), retour.ImagePrincipale.Image.Size)
-                Assert.False(Sombre(LireImage(Path.Combine(dossier, "1.bmp")), 20, 30))
+                Assert.Equal(RacineWindows & "\import1", retour.chemindossier.Text)
+                Assert.True(retour.CheckBox1.Checked)
+                Assert.False(retour.fleche3.Visible)
+                Assert.False(Sombre(LireImage(Path.Combine(dossier, "40.bmp")), 20, 30))
                 Sur(Sub() retour.Hide())
             Else
                 Cliquer(import.remplacerfichier)
-                Dim grande As Bitmap = LireImage(Path.Combine(dossier, "1+.bmp"))
-                Dim petite As Bitmap = LireImage(Path.Combine(dossier, "1.bmp"))
+                Dim grande As Bitmap = LireImage(Path.Combine(dossier, "40+.bmp"))
+                Dim petite As Bitmap = LireImage(Path.Combine(dossier, "40.bmp"))
                 Assert.Equal(New Size(384, 192), grande.Size)
                 Assert.Equal(New Size(128, 64), petite.Size)
                 Assert.True(Sombre(grande, 100, 100) And Sombre(petite, 20, 30))
@@ -39,7 +42,6 @@ Public Class FenetresTests
             End If
         Next
         ' A text page is not imported onto.
-        RVProc.Put_Private_Profile_String("Image1", "ImageType", "T", RacineWindows & "\import1\SolriRen.ini")
         Dim texte As Menu_General = Ouvrir("import1")
         Cliquer(texte.importimage)
         Assert.Contains("Vous ne pouvez pas importer sur une image de type texte", Messages)
@@ -57,6 +59,7 @@ Public Class FenetresTests
         Cliquer(biblio.Cancel)
         Dim retour As Menu_General = Fenetre(Of Menu_General)()
         Assert.Equal(RacineWindows & "\biblio1", retour.chemindossier.Text)
+        Assert.False(retour.fleche3.Visible)
         Assert.True(retour.editbuton.Enabled)
         Sur(Sub() retour.Hide())
     End Sub
