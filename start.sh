@@ -22,4 +22,4 @@ trap 'kill $pids 2>/dev/null' EXIT
 while [ ! -e LCD ]; do sleep 0.1; done
 mono "$lcd" LCD > afficheur.log &
 pids="$pids $!"
-CAIRO_DEBUG=xrender-version=0.0 MONO_MWF_SCALING=disable LD_PRELOAD="$bin/libwindows.so" mono "$bin/SolriRen.exe"
+MONO_MWF_SCALING=disable LD_PRELOAD="$bin/libwindows.so" mono "$bin/SolriRen.exe"

@@ -6,5 +6,5 @@ here="$(cd "$(dirname "$0")" && pwd)"
 dotnet build "$here/tests/SolriRen.Tests.vbproj" >&2
 export DRIVE_C="$(mktemp -d)"
 trap 'rm -rf "$DRIVE_C"' EXIT
-CAIRO_DEBUG=xrender-version=0.0 MONO_MWF_SCALING=disable LD_PRELOAD="$here/src/bin/Debug/net48/libwindows.so" \
-    xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test --no-build "$here/tests/SolriRen.Tests.vbproj" "$@"
+MONO_MWF_SCALING=disable LD_PRELOAD="$here/src/bin/Debug/net48/libwindows.so" \
+    xvfb-run -a -s "-screen 0 1280x1024x24 -extension MIT-SHM" dotnet test --no-build "$here/tests/SolriRen.Tests.vbproj" "$@"

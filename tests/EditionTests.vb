@@ -69,7 +69,7 @@ Public Class EditionTests
         Dim menu As Menu_General = Ouvrir("bmp24")
         Cliquer(menu.editbuton)
         Cliquer(menu.editblack1)
-        Cliquer(menu.editfullrectangle1)
+        Cliquer(menu.editfullcircle1)
         Glisser(menu.ImagePrincipale, 250, 120, 330, 170)
         Sauver(menu)
         Dim grande As Bitmap = LireImage(Path.Combine(dossier, "1+.bmp"))
