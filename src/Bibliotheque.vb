@@ -15,7 +15,7 @@ Public Class Bibliotheque
     End Sub
 
     ''' <summary>
-    ''' Reads the type of image 1 from SolriRen.ini in the chemin folder. "T" is passed for
+    ''' Reads the type of each image from SolriRen.ini in the chemin folder. "T" is passed for
     ''' the ImageType key.
     ''' </summary>
     Public Sub Bibliotheque_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -35,32 +35,39 @@ Public Class Bibliotheque
 
         Call Get_Private_Profile_String("General", "NbImage", 77, NbImage, chemin.Text & "\SolriRen.ini") 'Récupéreation du nombre total d'images
 
-        Call Get_Private_Profile_String("Image" & Trim(Str(1)), "ImageType", "T", imagetype, chemin.Text & "\SolriRen.ini") 'Récupération du type d'images
-        ' Str puts a leading space before positive numbers, so an imagetype of "T" gives "T-
-        ' 1".
-        typ = Mid(imagetype, 1, 1) & "-" & Str(Len(imagetype)) 'Récupère le type d'images
+        ' Each image up to NbImage whose file of its type is in the folder is listed.
+        For i = 1 To Val(NbImage)
+            Call Get_Private_Profile_String("Image" & Trim(Str(i)), "ImageType", "T", imagetype, chemin.Text & "\SolriRen.ini") 'Récupération du type d'images
+            ' Str puts a leading space before positive numbers, so an imagetype of "T" gives "T-
+            ' 1".
+            typ = Mid(imagetype, 1, 1) & "-" & Str(Len(imagetype)) 'Récupère le type d'images
 
 
 
-        imageselectionport = chemin.Text & "\" & 1 & "0.bmp"
+            imageselectionport = chemin.Text & "\" & 1 & "0.bmp"
 
-        ' Trim lets a padded " T" still count as a text image. Any other value loads the
-        ' button bitmap 1.bmp instead of Texte1.bmp.
-        If Trim(imagetype) = "T" Then
+            ' Trim lets a padded " T" still count as a text image. Any other value loads the
+            ' button bitmap 1.bmp instead of Texte1.bmp.
+            If Trim(imagetype) = "T" Then
 
-            imagepp = chemin.Text & "\" & "Texte" & 1 & ".bmp" 'Image principale
-            ' Image.FromFile throws when the file is missing, and keeps the file open while
-            ' the image is in use.
-            bitmap1 = Image.FromFile(imagepp) 'chargement de l'image principale
-            ImageList1.Images.Add(bitmap1)
-            ListView1.Items.Add("1")
-        Else
+                imagepp = chemin.Text & "\" & "Texte" & i & ".bmp" 'Image principale
+                ' Image.FromFile throws when the file is missing, and keeps the file open while
+                ' the image is in use.
+                If System.IO.File.Exists(imagepp) Then
+                    bitmap1 = Image.FromFile(imagepp) 'chargement de l'image principale
+                    ImageList1.Images.Add(bitmap1)
+                    ListView1.Items.Add(CStr(i))
+                End If
+            Else
 
-            imagepp = chemin.Text & "\" & 1 & ".bmp" 'Image principale
-            bitmap1 = Image.FromFile(imagepp) 'chargement de l'image principale
-            ImageList1.Images.Add(bitmap1)
-            ListView1.Items.Add("1")
-        End If
+                imagepp = chemin.Text & "\" & i & ".bmp" 'Image principale
+                If System.IO.File.Exists(imagepp) Then
+                    bitmap1 = Image.FromFile(imagepp) 'chargement de l'image principale
+                    ImageList1.Images.Add(bitmap1)
+                    ListView1.Items.Add(CStr(i))
+                End If
+            End If
+        Next i
 
     End Sub
     ''' <summary>
@@ -89,9 +96,9 @@ Public Class Bibliotheque
         Menu_General.uploadbuton.Enabled = True
         Menu_General.settingsbuton.Enabled = True
 
-        ' Only Texte<n>.bmp is checked, so Texte<n>+.bmp must also exist or FromFile throws.
-        ' Without Texte<n>.bmp, both boxes show 0.bmp.
-        If System.IO.File.Exists(fich) Then
+        ' Texte<n>.bmp and Texte<n>+.bmp are both checked, since FromFile throws on an absent
+        ' file. Without either, both boxes show 0.bmp.
+        If System.IO.File.Exists(fich) And System.IO.File.Exists(newimage) Then
             Menu_General.chemindossier.Text = texte
             Menu_General.ImagePrincipale.Image = Nothing
             Menu_General.PictureBox1.Image = Nothing

@@ -877,6 +877,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             ' The display confirms a page by echoing its header, "w10" for page 1
@@ -933,6 +934,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             Reception = ""
@@ -986,6 +988,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             Reception = ""
@@ -1039,6 +1042,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             Reception = ""
@@ -1092,6 +1096,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             Reception = ""
@@ -1144,6 +1149,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             Reception = ""
@@ -1196,6 +1202,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
                             Reception = ""
@@ -1248,6 +1255,7 @@ Partial Public Class Menu_General
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
+                                Continue For
                             End If
 
 
@@ -1303,6 +1311,13 @@ Partial Public Class Menu_General
                                     Attente(100)
                                     MsgBox("Problème de déconnexion")
                                 End If
+                            Else
+                                MsgBox("problème de communication")
+                                Do While Not MSComm2.InBufferCount = 0
+                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                Loop
+                                MSComm2.PortOpen = False
+                                Attente(100)
                             End If
                         Else
                             ' The display did not echo "connect". The port is closed and the loop

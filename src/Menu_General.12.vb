@@ -84,7 +84,9 @@ Partial Public Class Menu_General
                     System.IO.Directory.CreateDirectory("C:\" + nom1 + "\MELBENOR\SolriRen\" & nouveaudossier)
                 End If
             Catch exp As Exception
-
+                ' The folder could not be created: nothing is read into it.
+                MsgBox("Impossible de créer le dossier " & nouveaudossier)
+                GoTo exit0
             End Try
             ' FOR TEMPORAIRE
             For i = 1 To 77
@@ -252,14 +254,15 @@ Partial Public Class Menu_General
                         reponse1 = reponse1 + MSComm2.Input
                     Loop Until InStr(reponse1, vbCr) Or timeout1 > 10
                     ' Only the first page shows the port message, and on later pages the same
-                    ' timeout leaves silently. The GoTo leaves the page loop at once. It skips
-                    ' copying SolriRen.ini and 0.bmp into the new folder and goes straight to
-                    ' the reload at exit0.
+                    ' timeout leaves silently. The port is closed, then the GoTo leaves the page
+                    ' loop at once. It skips copying SolriRen.ini and 0.bmp into the new folder
+                    ' and goes straight to the reload at exit0.
                     If timeout1 > 10 Then
                         If i = 1 Then
                             MsgBox("Veuillez vérifier que le port sélectionné est disponible")
 
                         End If
+                        MSComm2.PortOpen = False
                         GoTo exit0
                     ElseIf timeout1 > 10 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
@@ -682,7 +685,7 @@ Partial Public Class Menu_General
                             sw6.Close()
                         Next
                     Next
-                    PictureBox1.Image = cheminfichimage1
+                    PictureBox1.Image = cheminfichimage2
                 End If
                 'EXIT 1
                 If System.IO.File.Exists(tableaurecup2) Then

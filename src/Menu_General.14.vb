@@ -88,7 +88,7 @@ Partial Public Class Menu_General
             editsave.Enabled = True
             image = Me.chemindossier.Text & "\" & ascenseur.Value & ".bmp"
             imageplus = Me.chemindossier.Text & "\" & ascenseur.Value & "+.bmp"
-            If Not IO.File.Exists(image) Then
+            If Not (IO.File.Exists(image) And IO.File.Exists(imageplus)) Then
                 image = imagevierge
                 imageplus = imagevierge
             End If
@@ -103,7 +103,7 @@ Partial Public Class Menu_General
             TypeDest.Text = "T"
             image = Me.chemindossier.Text & "\" & "Texte" & ascenseur.Value & ".bmp"
             imageplus = Me.chemindossier.Text & "\" & "Texte" & ascenseur.Value & "+.bmp"
-            If Not IO.File.Exists(image) Then
+            If Not (IO.File.Exists(image) And IO.File.Exists(imageplus)) Then
                 image = imagevierge
                 imageplus = imagevierge
             End If

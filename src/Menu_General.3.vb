@@ -249,6 +249,7 @@ Partial Public Class Menu_General
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
                 gfx.DrawLine(ThePen, PreviousPoint.X, PreviousPoint.Y, myPoint.X, myPoint.Y)
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -272,10 +273,10 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                ' Width and height are end minus start, so they go negative when the drag runs
-                ' left or up. An anchor of (50,40) and a release at (20,60) give width -30 and
-                ' height 20.
-                gfx.DrawRectangle(ThePen, PreviousPoint.X, PreviousPoint.Y, myPoint.X - PreviousPoint.X, myPoint.Y - PreviousPoint.Y)
+                ' The box starts at the smaller corner, so a drag left or up draws too. An
+                ' anchor of (50,40) and a release at (20,60) give a box at (20,40), 30 by 20.
+                gfx.DrawRectangle(ThePen, Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -300,7 +301,8 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillRectangle(New SolidBrush(Color.Black), PreviousPoint.X, PreviousPoint.Y, myPoint.X - PreviousPoint.X, myPoint.Y - PreviousPoint.Y)
+                gfx.FillRectangle(New SolidBrush(Color.Black), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -323,7 +325,8 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillRectangle(New SolidBrush(Color.White), PreviousPoint.X, PreviousPoint.Y, myPoint.X - PreviousPoint.X, myPoint.Y - PreviousPoint.Y)
+                gfx.FillRectangle(New SolidBrush(Color.White), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -349,7 +352,8 @@ Partial Public Class Menu_General
                 ' The ellipse fits the box from the anchor to the release point. A drag from
                 ' (10,10) to (110,60) gives a 100 by 50 ellipse, not a circle centred on the
                 ' anchor.
-                gfx.DrawEllipse(ThePen, PreviousPoint.X, PreviousPoint.Y, myPoint.X - PreviousPoint.X, myPoint.Y - PreviousPoint.Y)
+                gfx.DrawEllipse(ThePen, Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -372,7 +376,8 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillEllipse(New SolidBrush(Color.Black), PreviousPoint.X, PreviousPoint.Y, myPoint.X - PreviousPoint.X, myPoint.Y - PreviousPoint.Y)
+                gfx.FillEllipse(New SolidBrush(Color.Black), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -395,7 +400,8 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillEllipse(New SolidBrush(Color.White), PreviousPoint.X, PreviousPoint.Y, myPoint.X - PreviousPoint.X, myPoint.Y - PreviousPoint.Y)
+                gfx.FillEllipse(New SolidBrush(Color.White), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
             End If
@@ -434,27 +440,27 @@ Partial Public Class Menu_General
     End Sub
 
     ''' <summary>
-    ''' Sets every button pair to the opposite of editpencil1_Click: pencil goes back to its "1"
-    ''' button, and every other tool shows its "2" button. The other "2" handlers below do the same
-    ''' for their own tool.
+    ''' Clicking the selected pencil unselects it: pencil goes back to its "1" button, and every
+    ''' other tool stays on its "1" button, so no tool is selected. The other "2" handlers below do
+    ''' the same for their own tool.
     ''' </summary>
     Public Sub editpencil2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editpencil2.Click
         editpencil1.Visible = True
         editpencil2.Visible = False
-        editerase1.Visible = False
-        editerase2.Visible = True
-        editline1.Visible = False
-        editline2.Visible = True
-        editemptyrectangle1.Visible = False
-        editemptyrectangle2.Visible = True
-        editfullrectangle1.Visible = False
-        editfullrectangle2.Visible = True
-        editemptycircle1.Visible = False
-        editemptycircle2.Visible = True
-        editfullcircle1.Visible = False
-        editfullcircle2.Visible = True
-        editfilling1.Visible = False
-        editfilling2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
+        editline1.Visible = True
+        editline2.Visible = False
+        editemptyrectangle1.Visible = True
+        editemptyrectangle2.Visible = False
+        editfullrectangle1.Visible = True
+        editfullrectangle2.Visible = False
+        editemptycircle1.Visible = True
+        editemptycircle2.Visible = False
+        editfullcircle1.Visible = True
+        editfullcircle2.Visible = False
+        editfilling1.Visible = True
+        editfilling2.Visible = False
     End Sub
 
     Public Sub editfilling1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editfilling1.Click
@@ -477,22 +483,22 @@ Partial Public Class Menu_General
     End Sub
 
     Public Sub editfilling2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editfilling2.Click
-        editerase1.Visible = False
-        editerase2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
         editfilling1.Visible = True
         editfilling2.Visible = False
-        editpencil1.Visible = False
-        editpencil2.Visible = True
-        editline1.Visible = False
-        editline2.Visible = True
-        editemptyrectangle1.Visible = False
-        editemptyrectangle2.Visible = True
-        editfullrectangle1.Visible = False
-        editfullrectangle2.Visible = True
-        editemptycircle1.Visible = False
-        editemptycircle2.Visible = True
-        editfullcircle1.Visible = False
-        editfullcircle2.Visible = True
+        editpencil1.Visible = True
+        editpencil2.Visible = False
+        editline1.Visible = True
+        editline2.Visible = False
+        editemptyrectangle1.Visible = True
+        editemptyrectangle2.Visible = False
+        editfullrectangle1.Visible = True
+        editfullrectangle2.Visible = False
+        editemptycircle1.Visible = True
+        editemptycircle2.Visible = False
+        editfullcircle1.Visible = True
+        editfullcircle2.Visible = False
     End Sub
 
     Public Sub editline1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editline1.Click
@@ -517,20 +523,20 @@ Partial Public Class Menu_General
     Public Sub editline2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editline2.Click
         editline1.Visible = True
         editline2.Visible = False
-        editerase1.Visible = False
-        editerase2.Visible = True
-        editfilling1.Visible = False
-        editfilling2.Visible = True
-        editpencil1.Visible = False
-        editpencil2.Visible = True
-        editemptyrectangle1.Visible = False
-        editemptyrectangle2.Visible = True
-        editfullrectangle1.Visible = False
-        editfullrectangle2.Visible = True
-        editemptycircle1.Visible = False
-        editemptycircle2.Visible = True
-        editfullcircle1.Visible = False
-        editfullcircle2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
+        editfilling1.Visible = True
+        editfilling2.Visible = False
+        editpencil1.Visible = True
+        editpencil2.Visible = False
+        editemptyrectangle1.Visible = True
+        editemptyrectangle2.Visible = False
+        editfullrectangle1.Visible = True
+        editfullrectangle2.Visible = False
+        editemptycircle1.Visible = True
+        editemptycircle2.Visible = False
+        editfullcircle1.Visible = True
+        editfullcircle2.Visible = False
     End Sub
 
     Public Sub editemptyrectangle1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editemptyrectangle1.Click
@@ -555,20 +561,20 @@ Partial Public Class Menu_General
     Public Sub editemptyrectangle2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editemptyrectangle2.Click
         editemptyrectangle1.Visible = True
         editemptyrectangle2.Visible = False
-        editerase1.Visible = False
-        editerase2.Visible = True
-        editline1.Visible = False
-        editline2.Visible = True
-        editfilling1.Visible = False
-        editfilling2.Visible = True
-        editpencil1.Visible = False
-        editpencil2.Visible = True
-        editfullrectangle1.Visible = False
-        editfullrectangle2.Visible = True
-        editemptycircle1.Visible = False
-        editemptycircle2.Visible = True
-        editfullcircle1.Visible = False
-        editfullcircle2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
+        editline1.Visible = True
+        editline2.Visible = False
+        editfilling1.Visible = True
+        editfilling2.Visible = False
+        editpencil1.Visible = True
+        editpencil2.Visible = False
+        editfullrectangle1.Visible = True
+        editfullrectangle2.Visible = False
+        editemptycircle1.Visible = True
+        editemptycircle2.Visible = False
+        editfullcircle1.Visible = True
+        editfullcircle2.Visible = False
     End Sub
 
     Public Sub editfullrectangle1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editfullrectangle1.Click
@@ -593,20 +599,20 @@ Partial Public Class Menu_General
     Public Sub editfullrectangle2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editfullrectangle2.Click
         editfullrectangle1.Visible = True
         editfullrectangle2.Visible = False
-        editerase1.Visible = False
-        editerase2.Visible = True
-        editemptyrectangle1.Visible = False
-        editemptyrectangle2.Visible = True
-        editline1.Visible = False
-        editline2.Visible = True
-        editfilling1.Visible = False
-        editfilling2.Visible = True
-        editpencil1.Visible = False
-        editpencil2.Visible = True
-        editemptycircle1.Visible = False
-        editemptycircle2.Visible = True
-        editfullcircle1.Visible = False
-        editfullcircle2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
+        editemptyrectangle1.Visible = True
+        editemptyrectangle2.Visible = False
+        editline1.Visible = True
+        editline2.Visible = False
+        editfilling1.Visible = True
+        editfilling2.Visible = False
+        editpencil1.Visible = True
+        editpencil2.Visible = False
+        editemptycircle1.Visible = True
+        editemptycircle2.Visible = False
+        editfullcircle1.Visible = True
+        editfullcircle2.Visible = False
     End Sub
 
     Public Sub editemptycircle1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editemptycircle1.Click
@@ -631,20 +637,20 @@ Partial Public Class Menu_General
     Public Sub editemptycircle2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editemptycircle2.Click
         editemptycircle1.Visible = True
         editemptycircle2.Visible = False
-        editerase1.Visible = False
-        editerase2.Visible = True
-        editfullrectangle1.Visible = False
-        editfullrectangle2.Visible = True
-        editemptyrectangle1.Visible = False
-        editemptyrectangle2.Visible = True
-        editline1.Visible = False
-        editline2.Visible = True
-        editfilling1.Visible = False
-        editfilling2.Visible = True
-        editpencil1.Visible = False
-        editpencil2.Visible = True
-        editfullcircle1.Visible = False
-        editfullcircle2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
+        editfullrectangle1.Visible = True
+        editfullrectangle2.Visible = False
+        editemptyrectangle1.Visible = True
+        editemptyrectangle2.Visible = False
+        editline1.Visible = True
+        editline2.Visible = False
+        editfilling1.Visible = True
+        editfilling2.Visible = False
+        editpencil1.Visible = True
+        editpencil2.Visible = False
+        editfullcircle1.Visible = True
+        editfullcircle2.Visible = False
     End Sub
 
     Public Sub editfullcircle1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editfullcircle1.Click

@@ -8,28 +8,27 @@ Partial Public Class Menu_General
 
 
     ''' <summary>
-    ''' Selects the filled circle. Tools work the other way round from colours: the "1" button is
-    ''' shown for the chosen tool, and every other tool goes back to its "2" button, so only one
-    ''' tool shows as chosen. The colour buttons are left alone, so the ink does not change with the
-    ''' tool.
+    ''' Unselects the filled circle: its "1" button shows again, and every other tool stays on its
+    ''' "1" button, so no tool is selected. The colour buttons are left alone, so the ink does not
+    ''' change with the tool.
     ''' </summary>
     Public Sub editfullcircle2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editfullcircle2.Click
         editfullcircle1.Visible = True
         editfullcircle2.Visible = False
-        editerase1.Visible = False
-        editerase2.Visible = True
-        editemptycircle1.Visible = False
-        editemptycircle2.Visible = True
-        editfullrectangle1.Visible = False
-        editfullrectangle2.Visible = True
-        editemptyrectangle1.Visible = False
-        editemptyrectangle2.Visible = True
-        editline1.Visible = False
-        editline2.Visible = True
-        editfilling1.Visible = False
-        editfilling2.Visible = True
-        editpencil1.Visible = False
-        editpencil2.Visible = True
+        editerase1.Visible = True
+        editerase2.Visible = False
+        editemptycircle1.Visible = True
+        editemptycircle2.Visible = False
+        editfullrectangle1.Visible = True
+        editfullrectangle2.Visible = False
+        editemptyrectangle1.Visible = True
+        editemptyrectangle2.Visible = False
+        editline1.Visible = True
+        editline2.Visible = False
+        editfilling1.Visible = True
+        editfilling2.Visible = False
+        editpencil1.Visible = True
+        editpencil2.Visible = False
 
     End Sub
 
@@ -51,6 +50,7 @@ Partial Public Class Menu_General
         editwhite2.Visible = False
         editblack1.Visible = False
         editblack2.Visible = True
+        ThePen.Color = Color.Black
 
     End Sub
     ''' <summary>
@@ -116,12 +116,14 @@ Partial Public Class Menu_General
         If System.IO.File.Exists(filepath1) = False Then
             largeur = 128
         Else
-            largeur = System.Drawing.Image.FromFile(filepath1).Width
+            Using ancienne As Image = System.Drawing.Image.FromFile(filepath1)
+                largeur = ancienne.Width
+            End Using
         End If
 
-        ' This path runs only when neither file exists. If either one is present, the old files
-        ' are replaced in the other branch.
-        If (System.IO.File.Exists(filepath1) = False And System.IO.File.Exists(nomimage) = False) Then
+        ' This path runs when the plain file does not exist, since the other branch copies it. If
+        ' it is present, the old files are replaced in the other branch.
+        If System.IO.File.Exists(filepath1) = False Then
             captureX.CaptureWindowToFile(Me.ImagePrincipale.Handle, nomimage, System.Drawing.Imaging.ImageFormat.Bmp)
             ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomimage)
 
@@ -284,12 +286,12 @@ Partial Public Class Menu_General
             For x = 0 To 127
                 ' Packs eight rows into one byte per column, with row line1 as bit 0 and row
                 ' line1+7 as bit 7. For example, a column whose top three pixels are dark and the
-                ' rest white gives 1+2+4 = 7, written as "7"; a column of eight dark pixels gives
+                ' rest white gives 1+2+4 = 7, written as "07"; a column of eight dark pixels gives
                 ' 255, written as "FF".
                 d = tableau3(x, line1) + tableau3(x, line1 + 1) * 2 + tableau3(x, line1 + 2) * 4 + tableau3(x, line1 + 3) * 8 + tableau3(x, line1 + 4) * 16 + tableau3(x, line1 + 5) * 32 + tableau3(x, line1 + 6) * 64 + tableau3(x, line1 + 7) * 128
-                ' Hex adds no leading zero, so each column writes one or two characters, and the
-                ' length of the row depends on the picture.
-                hexa = Hex(d)
+                ' Hex adds no leading zero, so one is put before a single digit: each column writes
+                ' two characters, as the band files of the transfers do.
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -311,7 +313,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 95
                 d = tableau3(x, line1) + tableau3(x, line1 + 1) * 2 + tableau3(x, line1 + 2) * 4 + tableau3(x, line1 + 3) * 8 + tableau3(x, line1 + 4) * 16 + tableau3(x, line1 + 5) * 32 + tableau3(x, line1 + 6) * 64 + tableau3(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -366,7 +368,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 127
                 d = tableau4(x, line1) + tableau4(x, line1 + 1) * 2 + tableau4(x, line1 + 2) * 4 + tableau4(x, line1 + 3) * 8 + tableau4(x, line1 + 4) * 16 + tableau4(x, line1 + 5) * 32 + tableau4(x, line1 + 6) * 64 + tableau4(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -388,7 +390,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 95
                 d = tableau4(x, line1) + tableau4(x, line1 + 1) * 2 + tableau4(x, line1 + 2) * 4 + tableau4(x, line1 + 3) * 8 + tableau4(x, line1 + 4) * 16 + tableau4(x, line1 + 5) * 32 + tableau4(x, line1 + 6) * 64 + tableau4(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -443,7 +445,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 127
                 d = tableau5(x, line1) + tableau5(x, line1 + 1) * 2 + tableau5(x, line1 + 2) * 4 + tableau5(x, line1 + 3) * 8 + tableau5(x, line1 + 4) * 16 + tableau5(x, line1 + 5) * 32 + tableau5(x, line1 + 6) * 64 + tableau5(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -465,7 +467,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 95
                 d = tableau5(x, line1) + tableau5(x, line1 + 1) * 2 + tableau5(x, line1 + 2) * 4 + tableau5(x, line1 + 3) * 8 + tableau5(x, line1 + 4) * 16 + tableau5(x, line1 + 5) * 32 + tableau5(x, line1 + 6) * 64 + tableau5(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -520,7 +522,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 127
                 d = tableau6(x, line1) + tableau6(x, line1 + 1) * 2 + tableau6(x, line1 + 2) * 4 + tableau6(x, line1 + 3) * 8 + tableau6(x, line1 + 4) * 16 + tableau6(x, line1 + 5) * 32 + tableau6(x, line1 + 6) * 64 + tableau6(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -542,7 +544,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 95
                 d = tableau6(x, line1) + tableau6(x, line1 + 1) * 2 + tableau6(x, line1 + 2) * 4 + tableau6(x, line1 + 3) * 8 + tableau6(x, line1 + 4) * 16 + tableau6(x, line1 + 5) * 32 + tableau6(x, line1 + 6) * 64 + tableau6(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -599,7 +601,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 127
                 d = tableau7(x, line1) + tableau7(x, line1 + 1) * 2 + tableau7(x, line1 + 2) * 4 + tableau7(x, line1 + 3) * 8 + tableau7(x, line1 + 4) * 16 + tableau7(x, line1 + 5) * 32 + tableau7(x, line1 + 6) * 64 + tableau7(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -621,7 +623,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 95
                 d = tableau7(x, line1) + tableau7(x, line1 + 1) * 2 + tableau7(x, line1 + 2) * 4 + tableau7(x, line1 + 3) * 8 + tableau7(x, line1 + 4) * 16 + tableau7(x, line1 + 5) * 32 + tableau7(x, line1 + 6) * 64 + tableau7(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -676,7 +678,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 127
                 d = tableau8(x, line1) + tableau8(x, line1 + 1) * 2 + tableau8(x, line1 + 2) * 4 + tableau8(x, line1 + 3) * 8 + tableau8(x, line1 + 4) * 16 + tableau8(x, line1 + 5) * 32 + tableau8(x, line1 + 6) * 64 + tableau8(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()
@@ -698,7 +700,7 @@ Partial Public Class Menu_General
             y = line1
             For x = 0 To 95
                 d = tableau8(x, line1) + tableau8(x, line1 + 1) * 2 + tableau8(x, line1 + 2) * 4 + tableau8(x, line1 + 3) * 8 + tableau8(x, line1 + 4) * 16 + tableau8(x, line1 + 5) * 32 + tableau8(x, line1 + 6) * 64 + tableau8(x, line1 + 7) * 128
-                hexa = Hex(d)
+                hexa = Hex(d).PadLeft(2, "0"c)
                 sw1.Write(hexa)
             Next
             sw1.WriteLine()

@@ -32,7 +32,7 @@ Partial Public Class Menu_General
             End If
 
             ' The plain file fills the small preview and the "+" file fills the main view; 0.bmp
-            ' is shown in both when the plain file is missing.
+            ' is shown in both when either file is missing.
             cheminimgsup = Me.chemindossier.Text & "\" & ascenseur.Value & ".bmp"
             changebgremove = Me.chemindossier.Text & "\" & ascenseur.Value & "+.bmp"
             chemineffacesup = Me.chemindossier.Text & "\" & "0.bmp"
@@ -60,9 +60,8 @@ Partial Public Class Menu_General
                 imagedest.Text = ascenseur.Value
                 TypeDest.Text = "B"
                 editsave.Enabled = True
-                ' Only the plain file is tested; the "+" file is then opened unchecked, and
-                ' Bitmap.FromFile throws if it is absent.
-                If File.Exists(cheminimgsup) Then
+                ' Both files are tested, since Bitmap.FromFile throws on an absent file.
+                If File.Exists(cheminimgsup) And File.Exists(changebgremove) Then
 
                     Textebox1.Image = Nothing
                     ' Bitmap.FromFile keeps each file locked while its image is alive, and the
@@ -91,7 +90,7 @@ Partial Public Class Menu_General
                 editsave.Enabled = False
 
                 ' Same existence rule as for bitmap pages, applied to the Texte files.
-                If File.Exists(chemindossiersupx) Then
+                If File.Exists(chemindossiersupx) And File.Exists(changebgremovex) Then
                     ImagePrincipale.Image = Nothing
                     Textebox1.Image = Bitmap.FromFile(changebgremovex)
                     PictureBox1.Image = Bitmap.FromFile(chemindossiersupx)
@@ -155,7 +154,7 @@ Partial Public Class Menu_General
                 imagedest.Text = ascenseur.Value
                 TypeDest.Text = "B"
                 editsave.Enabled = True
-                If File.Exists(cheminimg) Then
+                If File.Exists(cheminimg) And File.Exists(changebgremove) Then
                     Textebox1.Image = Nothing
                     ImagePrincipale.Image = Bitmap.FromFile(changebgremove)
 
@@ -177,7 +176,7 @@ Partial Public Class Menu_General
                 imagedest.Text = ascenseur.Value
                 TypeDest.Text = "T"
                 editsave.Enabled = False
-                If File.Exists(chemindossiersupx) Then
+                If File.Exists(chemindossiersupx) And File.Exists(changebgremovex) Then
                     ImagePrincipale.Image = Nothing
                     Textebox1.Image = Bitmap.FromFile(changebgremovex)
                     PictureBox1.Image = Bitmap.FromFile(chemindossiersupx)

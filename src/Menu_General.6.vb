@@ -64,9 +64,9 @@ Partial Public Class Menu_General
             Etage.Text = "Image " & ascenseur.Value
         End If
         ' The band data is taken from the plain image in PictureBox1, while ImagePrincipale shows
-        ' the "+" image. A page without its plain file falls back to 0.bmp in both boxes and is
+        ' the "+" image. A page without either file falls back to 0.bmp in both boxes and is
         ' then not transferred.
-        If File.Exists(nomimage) Then
+        If File.Exists(nomimage) And File.Exists(nomimage2) Then
             ImagePrincipale.Image = System.Drawing.Image.FromFile(nomimage2)
             PictureBox1.Image = System.Drawing.Image.FromFile(nomimage)
         Else
@@ -788,8 +788,8 @@ Partial Public Class Menu_General
                         secondhead = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in01 = msg_in01 + MSComm2.Input
                     Loop Until InStr(msg_in01, Chr(13)) Or secondhead > 100
-                    ' This timeout and the later ones close the port without leaving the Try, so
-                    ' execution goes on to the echo check that follows.
+                    ' This timeout, the later ones and each wrong echo close the port and leave the
+                    ' Try, as the first timeout does.
                     If secondhead > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
@@ -798,6 +798,7 @@ Partial Public Class Menu_General
                         Loop
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
 
                     End If
                     ' The echo is accepted with the page number either unpadded or padded.
@@ -853,6 +854,7 @@ Partial Public Class Menu_General
                         Loop
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'minuterie pour laisser le temps au LCD de sauvegarder ss données
 
                     End If
@@ -880,6 +882,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -941,6 +944,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -966,6 +970,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -1020,6 +1025,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -1043,6 +1049,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -1097,6 +1104,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -1120,6 +1128,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -1174,6 +1183,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -1197,6 +1207,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -1251,6 +1262,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -1274,6 +1286,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -1328,6 +1341,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -1350,6 +1364,7 @@ Partial Public Class Menu_General
                         'vide le buffer
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'libère le "timer"
 
                     End If
@@ -1405,6 +1420,7 @@ Partial Public Class Menu_General
 
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                         'Libère le "timer"
 
                     End If
@@ -1424,12 +1440,14 @@ Partial Public Class Menu_General
                         Do While MSComm2.InBufferCount <> 0
                             msg_in16 = msg_in16 + MSComm2.Input
                         Loop
-
+                        MSComm2.PortOpen = False
+                        Attente(100)
+                        Exit Try
 
                     End If
 
-                    ' This message is shown whether or not the band 8 echo matched. MsgBox is
-                    ' modal, so "disconn" is not sent until the user closes it.
+                    ' This message is shown once the band 8 echo has come, whether or not it
+                    ' matched. MsgBox is modal, so "disconn" is not sent until the user closes it.
                     MsgBox("Previsualisation sur l'Afficheur")
                     If msg_in17 = "trame__" & ascenseur.Value & "w" & "80" & Chr(13) _
                         Or msg_in17 = "trame__" & "0" & ascenseur.Value & "w" & "80" & Chr(13) Then
@@ -1458,6 +1476,7 @@ Partial Public Class Menu_General
                             'vide le buffer
                             MSComm2.PortOpen = False
                             Attente(100)
+                            Exit Try
                             'libère le "timer"
                         End If
                         ' Only an exact "disconn" plus CR counts as a clean disconnect. Any other
@@ -1483,6 +1502,13 @@ Partial Public Class Menu_General
                         End If
 
 
+                    Else
+                        MsgBox("problème de communication")
+                        Do While MSComm2.InBufferCount <> 0
+                            msg_in16 = msg_in16 + MSComm2.Input
+                        Loop
+                        MSComm2.PortOpen = False
+                        Attente(100)
                     End If
                 Else
                     ' This branch is taken when the answer to "connect" was not exactly "connect"

@@ -57,7 +57,7 @@ Partial Public Class Menu_General
             Cheminimage = chemindossier.Text & "\Texte" & ascenseur.Value & ".bmp"
             Cheminimage2 = chemindossier.Text & "\Texte" & ascenseur.Value & "+.bmp"
         End If
-        ' 0.bmp is shown in both boxes when the numbered image is absent.
+        ' 0.bmp is shown in both boxes when either numbered image is absent.
         Cheminimagevierge = chemindossier.Text & "\0.bmp"
         Cheminrépertoireplus = System.IO.Directory.GetCurrentDirectory
 
@@ -68,7 +68,7 @@ Partial Public Class Menu_General
             Etage.Text = "Image " & ascenseur.Value
         End If
 
-        If System.IO.File.Exists(Cheminimage) Then
+        If System.IO.File.Exists(Cheminimage) And System.IO.File.Exists(Cheminimage2) Then
             ' The "+" file is only displayed; the plain file in PictureBox1 is the one encoded
             ' below.
             ImagePrincipale.Image = System.Drawing.Image.FromFile(Cheminimage2)
@@ -876,6 +876,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The echo is accepted with or without the leading zero. For image 7,
@@ -925,6 +926,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
 
@@ -944,6 +946,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
 
                     End If
 
@@ -983,6 +986,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     resultat2 = ""
@@ -1001,6 +1005,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The strip 2 header echo ending in "w20" releases strip 3, which is sent from
@@ -1040,6 +1045,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     resultat2 = ""
@@ -1058,6 +1064,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The "w30" echo releases strip 4.
@@ -1095,6 +1102,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     resultat2 = ""
@@ -1113,6 +1121,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The "w40" echo releases strip 5.
@@ -1150,6 +1159,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     resultat2 = ""
@@ -1168,6 +1178,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The "w50" echo releases strip 6.
@@ -1205,6 +1216,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     resultat2 = ""
@@ -1223,6 +1235,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The "w60" echo releases strip 7.
@@ -1260,6 +1273,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     resultat2 = ""
@@ -1278,6 +1292,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The "w70" echo releases strip 8, the last pixel frame.
@@ -1315,6 +1330,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
 
@@ -1340,6 +1356,7 @@ Partial Public Class Menu_General
                         End While
                         MSComm2.PortOpen = False
                         Attente(100)
+                        Exit Try
                     End If
 
                     ' The strip 8 header echo ends in "w80". Only after it is "disconn" sent.
@@ -1365,6 +1382,7 @@ Partial Public Class Menu_General
                             End While
                             MSComm2.PortOpen = False
                             Attente(100)
+                            Exit Try
                         End If
 
 
@@ -1385,6 +1403,13 @@ Partial Public Class Menu_General
 
                         End If
 
+                    Else
+                        MsgBox("problème de communication")
+                        While Not MSComm2.InBufferCount = 0
+                            resultString35 = resultString35 + MSComm2.Input()
+                        End While
+                        MSComm2.PortOpen = False
+                        Attente(100)
                     End If
                 Else
                     ' Reached when the handshake reply is anything other than "connect" plus a

@@ -24,9 +24,8 @@ Partial Public Class Menu_General
             ' uses 4.bmp and 4+.bmp.
             imageBN = chemindossier.Text + "\Texte" & ascenseur.Value & ".bmp"
             imageici2 = chemindossier.Text + "\Texte" & ascenseur.Value & "+.bmp"
-            ' Only the plain file is tested, so the "+" file must exist beside it. Otherwise both
-            ' previews fall back to 0.bmp.
-            If File.Exists(imageBN) Then
+            ' Both files are tested; when either is missing, both previews fall back to 0.bmp.
+            If File.Exists(imageBN) And File.Exists(imageici2) Then
                 Textebox1.Image = Image.FromFile(imageici2)
                 ImagePrincipale.Image = Nothing
                 PictureBox1.Image = Image.FromFile(imageBN)
@@ -49,7 +48,7 @@ Partial Public Class Menu_General
             Textebox1.Text = vbNullString
             imageBN = chemindossier.Text + "\" & ascenseur.Value & ".bmp"
             imageici2 = chemindossier.Text + "\" & ascenseur.Value & "+.bmp"
-            If File.Exists(imageBN) Then
+            If File.Exists(imageBN) And File.Exists(imageici2) Then
                 Textebox1.Image = Nothing
                 ImagePrincipale.Image = Image.FromFile(imageici2)
                 PictureBox1.Image = Image.FromFile(imageBN)
@@ -114,8 +113,9 @@ Partial Public Class Menu_General
             End If
         ElseIf Texte.Text.Length = 0 Then
             MsgBox("Veuillez saisir du Texte SVP")
+            Exit Sub
         End If
-        ' This runs for every length, including empty input after the message.
+        ' This runs for every length but empty input, which leaves after the message.
         editsave.Enabled = True
 
     End Sub

@@ -957,6 +957,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
 
                             End If
@@ -1026,6 +1027,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
                             Word1$ = ""
@@ -1088,6 +1090,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
                             Word1$ = ""
@@ -1151,6 +1154,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
                             Word1$ = ""
@@ -1214,6 +1218,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
                             Word1$ = ""
@@ -1278,6 +1283,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
                             Word1$ = ""
@@ -1342,6 +1348,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
 
@@ -1406,6 +1413,7 @@ Partial Public Class Menu_General
                                 End While
                                 MSComm2.PortOpen = False
                                 RVProc.Attente(100)
+                                Continue For
 
                             End If
                             Word1$ = ""
@@ -1477,6 +1485,13 @@ Partial Public Class Menu_General
 
                                 End If
 
+                            Else
+                                MsgBox("problème de communication")
+                                While MSComm2.InBufferCount
+                                    ReceiveString = ReceiveString + CStr(MSComm2.Input)
+                                End While
+                                MSComm2.PortOpen = False
+                                RVProc.Attente(100)
                             End If
                         Else
                             ' A wrong reply to "connect" does not stop the run; the next image

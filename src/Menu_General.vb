@@ -64,7 +64,7 @@ Partial Public Class Menu_General
 
 #Region " Windows Form Designer generated code "
     Private Declare Function LoadCursorFromFile Lib "user32" Alias "LoadCursorFromFileA" _
-    (ByRef lpFileName As String) As Int32
+    (ByVal lpFileName As String) As Int32
 
     ''' <summary>
     ''' The system takes over the hcur handle and destroys it, so the same handle cannot be passed

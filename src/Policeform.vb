@@ -131,9 +131,9 @@ Public Class Policeform
         Menuform.Etage.Text = "Image 01"
         Menuform.fleche3.Visible = False
 
-        ' Only Imagenom is tested before loading, but Imagedos is loaded as well. Image.FromFile
-        ' keeps each file locked while its image is in use.
-        If (File.Exists(Imagenom)) = True Then
+        ' Imagenom and Imagedos are both tested before loading. Image.FromFile keeps each file
+        ' locked while its image is in use.
+        If (File.Exists(Imagenom) And File.Exists(Imagedos)) = True Then
 
             Menuform.ImagePrincipale.Image = Nothing
             Menuform.PictureBox1.Image = Nothing
@@ -253,7 +253,7 @@ Public Class Policeform
         Menuform.Etage.Text = "Image 01"
         Menuform.fleche3.Visible = False
 
-        If (File.Exists(Imagenom)) = True Then
+        If (File.Exists(Imagenom) And File.Exists(Imagedos)) = True Then
 
             Menuform.ImagePrincipale.Image = Nothing
             Menuform.PictureBox1.Image = Nothing

@@ -41,8 +41,9 @@ Public Class configuration
 
         End If
         adress1 = "C:\" & chem & "\MELBENOR\SolriRen\"
-        ' GetDirectories throws if the folder is missing. It returns full paths, which is why
-        ' the exclusions below compare whole paths.
+        ' GetDirectories throws if the folder is missing: the list then stays empty. It returns
+        ' full paths, which is why the exclusions below compare whole paths.
+        If Not System.IO.Directory.Exists(adress1) Then Exit Sub
         temp = System.IO.Directory.GetDirectories(adress1)
         Console.WriteLine(Me.Name)
 
@@ -76,9 +77,9 @@ Public Class configuration
         Menu_General.imageinit.Visible = True
 
 
-        ' With an empty folder name nothing is enabled, and the main window shows only a
-        ' prompt.
-        If Not texte = "" Then
+        ' With an empty folder name, or a folder with neither Texte1.bmp nor 0.bmp, nothing is
+        ' enabled, and the main window shows only a prompt.
+        If Not texte = "" And (System.IO.File.Exists(fich) Or System.IO.File.Exists(imageselection)) Then
 
             Menu_General.ascensdown.Enabled = True
             Menu_General.ascensup.Enabled = True
@@ -103,9 +104,9 @@ Public Class configuration
             Menu_General.MenuItem11.Enabled = True
 
 
-            ' Texte1.bmp decides the branch, and Texte1+.bmp must then exist too or FromFile
-            ' throws. Otherwise both boxes show 0.bmp.
-            If System.IO.File.Exists(fich) Then
+            ' Texte1.bmp and Texte1+.bmp decide the branch, since FromFile throws on an absent
+            ' file. Otherwise both boxes show 0.bmp.
+            If System.IO.File.Exists(fich) And System.IO.File.Exists(newimage) Then
                 Menu_General.chemindossier.Text = texte
                 Menu_General.ImagePrincipale.Image = Nothing
                 Menu_General.PictureBox1.Image = Nothing
@@ -159,9 +160,9 @@ Public Class configuration
                 Menu_General.Textebox1.Visible = False
                 Menu_General.Texte.Enabled = False
                 Menu_General.Texte.Text = ""
-                ' If the button bitmap is missing, both boxes fall back to 0.bmp. Its preview
-                ' <n>+.bmp must exist when <n>.bmp does.
-                If System.IO.File.Exists(fich) Then
+                ' If the button bitmap or its preview <n>+.bmp is missing, both boxes fall back
+                ' to 0.bmp.
+                If System.IO.File.Exists(fich) And System.IO.File.Exists(newimage) Then
 
 
                     Menu_General.Textebox1.Image = Nothing
@@ -187,7 +188,7 @@ Public Class configuration
                 Menu_General.Texte.Text = ""
                 ' Text mode shows its preview in Textebox1 and keeps ImagePrincipale hidden
                 ' and empty.
-                If System.IO.File.Exists(fichtexte) Then
+                If System.IO.File.Exists(fichtexte) And System.IO.File.Exists(newtexte) Then
                     Menu_General.ImagePrincipale.Image = Nothing
                     Menu_General.Textebox1.Image = Image.FromFile(newtexte)
                     Menu_General.PictureBox1.Image = Image.FromFile(fichtexte)

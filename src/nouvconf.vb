@@ -55,11 +55,14 @@ Public Class nouvconf
         Dim SolriRen_dir As String = ("C:\" & OSversiondef & "\MELBENOR\SolriRen\")
         Dim SolriRen_New_dir As String = ("C:\" & OSversiondef & "\MELBENOR\SolriRen\New\")
         ' This path has no trailing separator, so each copy target adds "\" before the file name,
-        ' while the template folder already ends with one. With an empty name the path is the
-        ' SolriRen folder itself, so if that folder exists the existing-configuration branch is
-        ' taken.
+        ' while the template folder already ends with one. An empty name is refused, since the
+        ' path would be the SolriRen folder itself.
         Dim SolriRen_Conf_dir As String = ("C:\" & OSversiondef & "\MELBENOR\SolriRen\" & mypathconfig)
 
+        If mypathconfig = "" Then
+            MsgBox("Veuillez saisir un Nom de Configuration SVP !")
+            Exit Sub
+        End If
         Try
             ' An existing configuration folder is never overwritten. The directory editor is shown
             ' with the name filled in, this form is hidden, and nothing is copied.
@@ -78,8 +81,8 @@ Public Class nouvconf
 
             ' FileCopy overwrites an existing target and throws when the source is missing or
             ' locked. The first failure ends the whole sequence: later files are not copied and
-            ' the new folder stays partly filled. The empty Catch then hides the error, so no
-            ' message appears and this form stays on screen.
+            ' the new folder stays partly filled. The Catch then says so, and this form stays on
+            ' screen.
             FileCopy(SolriRen_New_dir & "0.bmp", SolriRen_Conf_dir & "\0.bmp")
             FileCopy(SolriRen_New_dir & "Texte1.bmp", SolriRen_Conf_dir & "\Texte1.bmp")
             FileCopy(SolriRen_New_dir & "Texte1+.bmp", SolriRen_Conf_dir & "\Texte1+.bmp")
@@ -212,7 +215,7 @@ Public Class nouvconf
             Cancel.Visible = True
 
         Catch ex As Exception
-
+            MsgBox("Impossible de créer le dossier " & SolriRen_Conf_dir)
         End Try
     End Sub
 

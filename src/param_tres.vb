@@ -132,7 +132,7 @@ Public Class paramètres
 
         ' When the lookup above was skipped, imagefond is Nothing and File.Exists returns False,
         ' so 0.bmp is loaded instead.
-        If System.IO.File.Exists(imagefond) Then
+        If System.IO.File.Exists(imagefond) And System.IO.File.Exists(imagefond_otherfile) Then
             Menu_General.chemindossier.Text = namepath
             Menu_General.ImagePrincipale.Image = Nothing
             Menu_General.PictureBox1.Image = Nothing
@@ -209,9 +209,8 @@ Public Class paramètres
         OKPORT.Enabled = False
 
         ' With Option Strict Off, the text is converted to a number for these comparisons.
-        ' Non-numeric text raises an exception here, which is outside both Try blocks and before
-        ' the port is touched.
-        If contraste.Text > 23 And contraste.Text < 49 Then
+        ' Non-numeric or empty text is refused with the same message as a value out of range.
+        If IsNumeric(contraste.Text) AndAlso (contraste.Text > 23 And contraste.Text < 49) Then
             ' Hex of the typed value, padded to two digits. For example, 34 gives "22" and 5 gives
             ' "05". Across the range 24 to 48 the result is always two digits.
             If Hex(contraste.Text).Length = 2 Then
@@ -225,7 +224,7 @@ Public Class paramètres
         End If
         ' The backlight value must fit in one byte of two hex digits. For example, 150 gives "96"
         ' and 7 gives "07".
-        If backlight.Text > 0 And backlight.Text < 256 Then
+        If IsNumeric(backlight.Text) AndAlso (backlight.Text > 0 And backlight.Text < 256) Then
             If Hex(backlight.Text).Length = 2 Then
                 tramebacklight = Microsoft.VisualBasic.Hex(backlight.Text)
             Else
@@ -235,7 +234,7 @@ Public Class paramètres
             MsgBox("Veuillez corriger le backlight SVP (1-255)")
             Exit Sub
         End If
-        If tpsscroll.Text > 0 And tpsscroll.Text < 256 Then
+        If IsNumeric(tpsscroll.Text) AndAlso (tpsscroll.Text > 0 And tpsscroll.Text < 256) Then
             If Hex(tpsscroll.Text).Length = 2 Then
                 tramescroll = Microsoft.VisualBasic.Hex(tpsscroll.Text)
             Else
@@ -261,7 +260,7 @@ Public Class paramètres
 
         ' The delay is padded to four hex digits because it can exceed 255. For example, 5 gives
         ' "0005" and 300 gives "012C".
-        If delaisec.Text > 1 And delaisec.Text < 301 Then
+        If IsNumeric(delaisec.Text) AndAlso (delaisec.Text > 1 And delaisec.Text < 301) Then
             If Hex(delaisec.Text).Length = 4 Then
                 tramedelai = Microsoft.VisualBasic.Hex(delaisec.Text)
             ElseIf Hex(delaisec.Text).Length = 3 Then
@@ -277,7 +276,7 @@ Public Class paramètres
         End If
 
         ' The period uses the same four-digit padding as the delay. For example, 120 gives "0078".
-        If periodesec.Text > 1 And periodesec.Text < 301 Then
+        If IsNumeric(periodesec.Text) AndAlso (periodesec.Text > 1 And periodesec.Text < 301) Then
             If Hex(periodesec.Text).Length = 4 Then
                 tramedelai40 = Microsoft.VisualBasic.Hex(periodesec.Text)
             ElseIf Hex(periodesec.Text).Length = 3 Then
@@ -345,6 +344,7 @@ Public Class paramètres
                 While Menu_General.MSComm2.InBufferCount <> 0
                     recuperedata = recuperedata + Menu_General.MSComm2.Input
                 End While
+                Menu_General.MSComm2.PortOpen = False
                 OKPORT.Enabled = True
                 Exit Sub
             End If
@@ -577,7 +577,7 @@ Public Class paramètres
         Menu_General.Etage.Text = "Image 01" 'remise à la position initiale
         Menu_General.fleche3.Visible = False
 
-        If System.IO.File.Exists(imagefond) Then
+        If System.IO.File.Exists(imagefond) And System.IO.File.Exists(imagefond_otherfile) Then
             Menu_General.ImagePrincipale.Image = Nothing
             Menu_General.PictureBox1.Image = Nothing
             Menu_General.ImagePrincipale.Image = Image.FromFile(imagefond_otherfile)

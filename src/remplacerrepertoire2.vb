@@ -32,9 +32,9 @@ Public Class remplacerrepertoire2
         menugeneralvar.importimage.Enabled = True
         menugeneralvar.settingsbuton.Enabled = True
 
-        ' When 1.bmp exists, 1+.bmp must also exist or Image.FromFile throws. When 1.bmp is
-        ' absent, 0.bmp is loaded into both boxes.
-        If System.IO.File.Exists(resdir) Then
+        ' When 1.bmp and 1+.bmp exist they are loaded; Image.FromFile throws on an absent file,
+        ' so when either is absent, 0.bmp is loaded into both boxes.
+        If System.IO.File.Exists(resdir) And System.IO.File.Exists(resdir2) Then
 
             menugeneralvar.chemindossier.Text = nomconfig2.Text
             menugeneralvar.ImagePrincipale.Image = Nothing
@@ -858,7 +858,7 @@ Public Class remplacerrepertoire2
                     compteurtot = compteurtot + 2
 
                 Loop
-                menugeneralvar.PictureBox1.Image = objet1
+                menugeneralvar.PictureBox1.Image = bitmapblack
             End If
 
 
@@ -1256,9 +1256,9 @@ Public Class remplacerrepertoire2
         menugeneralvar.importimage.Enabled = True
         menugeneralvar.settingsbuton.Enabled = True
 
-        ' When 1.bmp exists, 1+.bmp must also exist or Image.FromFile throws. Otherwise 0.bmp is
-        ' loaded into both boxes.
-        If System.IO.File.Exists(resdir1) Then
+        ' When 1.bmp and 1+.bmp exist they are loaded; Image.FromFile throws on an absent file,
+        ' so otherwise 0.bmp is loaded into both boxes.
+        If System.IO.File.Exists(resdir1) And System.IO.File.Exists(resdir2) Then
 
             menugeneralvar.chemindossier.Text = nomconfig2.Text
             menugeneralvar.ImagePrincipale.Image = Nothing

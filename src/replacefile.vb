@@ -129,9 +129,9 @@ Partial Public Class replacefile
                 ' included, loads Texte1+.bmp and Texte1.bmp.
                 If Trim(imagetypeini) = "B" Then
                     affaire2.CheckBox1.Checked = False
-                    ' 1.bmp is loaded only when 1+.bmp exists; otherwise 0.bmp is shown in both
-                    ' boxes.
-                    If System.IO.File.Exists(nomconfig.Text & "\" & "1+.bmp") Then
+                    ' 1.bmp is loaded only when 1.bmp and 1+.bmp exist; otherwise 0.bmp is shown
+                    ' in both boxes.
+                    If System.IO.File.Exists(nomconfig.Text & "\" & "1+.bmp") And System.IO.File.Exists(nomconfig.Text & "\" & "1.bmp") Then
                         affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1+.bmp")
                         affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1.bmp")
                     Else
@@ -140,8 +140,14 @@ Partial Public Class replacefile
                     End If
                 Else
                     affaire2.CheckBox1.Checked = True
-                    affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte" & "1" & "+" & ".bmp")
-                    affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte1.bmp")
+                    ' Likewise Texte1+.bmp and Texte1.bmp, with 0.bmp in both boxes without them.
+                    If System.IO.File.Exists(nomconfig.Text & "\" & "Texte1+.bmp") And System.IO.File.Exists(nomconfig.Text & "\" & "Texte1.bmp") Then
+                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte" & "1" & "+" & ".bmp")
+                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte1.bmp")
+                    Else
+                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                    End If
                 End If
             End If
             affaire2.MenuItem9.Enabled = True
@@ -211,8 +217,8 @@ Partial Public Class replacefile
         affaire1.uploadbutontot.Enabled = True
         affaire1.importimage.Enabled = True
         affaire1.settingsbuton.Enabled = True
-        ' Only the "+" file is tested; img3 is loaded without a check.
-        If System.IO.File.Exists(img) = True Then
+        ' Both files are tested, since FromFile throws on an absent file.
+        If System.IO.File.Exists(img) = True And System.IO.File.Exists(img3) = True Then
             affaire1.chemindossier.Text = configtemp
             affaire1.ImagePrincipale.Image = Nothing
             affaire1.PictureBox1.Image = Nothing
@@ -260,7 +266,7 @@ Partial Public Class replacefile
             '
             ' Tester le type du fichier, uniquement pour les fichiers *.bmp et les dossiers
             '
-            sType = oFichierInfo.Extension.ToString()
+            sType = oFichierInfo.Extension.ToString().ToLower()
             Select Case sType
                 Case ".bmp"
                     ComboBox1.Items.Add(Entrées(i))
@@ -286,7 +292,12 @@ Partial Public Class replacefile
         Dim Entrées As String()
         ' Rechercher tous les sous-dossiers
         If System.IO.Directory.Exists(sRepertoireARechercher) Then
-            Entrées = System.IO.Directory.GetFileSystemEntries(sRepertoireARechercher)
+            Try
+                Entrées = System.IO.Directory.GetFileSystemEntries(sRepertoireARechercher)
+            Catch ex As UnauthorizedAccessException
+                ' A folder that may not be read stays in the box, as a picked file does.
+                Exit Sub
+            End Try
             Dim chemin As String
             chemin = ComboBox1.Text
             ' Clearing the list drops the selected text, so the picked path is saved and written
@@ -310,7 +321,7 @@ Partial Public Class replacefile
             '
             ' Tester le type du fichier, uniquement pour les fichiers *.bmp et les dossiers
             '
-            sType = oFichierInfo.Extension.ToString()
+            sType = oFichierInfo.Extension.ToString().ToLower()
             Select Case sType
                 Case ".bmp"
                     ComboBox1.Items.Add(Entrées(i))
@@ -343,7 +354,7 @@ Partial Public Class replacefile
             '
             ' Tester le type du fichier, uniquement pour les fichiers *.bmp et les dossiers
             '
-            sType = oFichierInfo.Extension.ToString()
+            sType = oFichierInfo.Extension.ToString().ToLower()
             Select Case sType
                 Case ".bmp"
                     ComboBox1.Items.Add(Entrées(i))

@@ -92,6 +92,13 @@ Public Class AfficheurTests
             Assert.Contains("Traitement terminé", Messages)
             Assert.True(menu.downloadbuton.Enabled)
         Next
+        ' Without its "+" file the page is not sent.
+        File.Delete(Path.Combine(dossier, "1+.bmp"))
+        For Each envoi As Action In {Sub() menu.downloadbuton.PerformClick(), Sub() menu.MenuItem10.PerformClick()}
+            Messages.Clear()
+            Sur(envoi)
+            Assert.Contains("Pas d'image à transférer", Messages)
+        Next
         Sur(Sub() menu.Hide())
     End Sub
 
@@ -122,6 +129,10 @@ Public Class AfficheurTests
         Dessiner(Path.Combine(dossier, "40.bmp"), New Point(12, 5), New Point(100, 60))
         Dessiner(Path.Combine(dossier, "Texte2.bmp"), New Point(1, 1))
         Dim menu As Menu_General = Ouvrir("source1")
+        ' A name that cannot be a folder, such as a file's, reads nothing.
+        Saisie = "SolriRen.ini"
+        Cliquer(menu.uploadbutontot)
+        Assert.Contains("Impossible de créer le dossier SolriRen.ini", Messages)
         Aller(menu, 40)
         Cliquer(menu.downloadbuton)
         Aller(menu, 2)
@@ -148,6 +159,7 @@ Public Class AfficheurTests
         Cliquer(Fenetre(Of Menu_General)().uploadbutontot)
         Cliquer(Fenetre(Of remplacerrepertoire2)().OkButton)
         Assert.True(Sombre(LireImage(Path.Combine(lu, "40.bmp")), 12, 5))
+
         Sur(Sub() Fenetre(Of Menu_General)().Hide())
     End Sub
 
@@ -197,9 +209,12 @@ Public Class AfficheurTests
         Assert.True(Sur(Function() Sombre(CType(menu.ImagePrincipale.Image, Bitmap), 50, 50)))
         Cliquer(menu.settingsbuton)
         Dim refus As paramètres = Fenetre(Of paramètres)()
-        Sur(Sub() refus.contraste.Text = "10")
-        Cliquer(refus.OKPORT)
-        Assert.Contains("Veuillez corriger le contraste SVP (24-48)", Messages)
+        For Each valeur As String In {"10", ""}
+            Messages.Clear()
+            Sur(Sub() refus.contraste.Text = valeur)
+            Cliquer(refus.OKPORT)
+            Assert.Contains("Veuillez corriger le contraste SVP (24-48)", Messages)
+        Next
         Assert.Empty(liaison.Lire())
         Assert.Same(refus, Fenetre(Of paramètres)())
         Sur(Sub() refus.contraste.Text = "40")
@@ -218,6 +233,138 @@ Public Class AfficheurTests
         Assert.Contains("Veuillez vérifier que le port sélectionné est disponible", Messages)
         Assert.True(menu.downloadbuton.Enabled And menu.openbuton.Enabled)
         Sur(Sub() menu.Hide())
+    End Sub
+
+End Class
+
+''' <summary>
+''' A display that answers as the stand-in does, on the other end of a socat pty pair whose first
+''' end is COM3 in the install root, save that it echoes "erreur" for the data frame of band Bande
+''' and, while Muet, leaves "connect" unanswered. It keeps the commands it received.
+''' </summary>
+Public Class AfficheurFautif
+    Implements IDisposable
+
+    Public Bande As Char = " "c
+    Public Muet As Boolean
+    Public ReadOnly Recus As New List(Of String)
+    Private ReadOnly socat As Process
+    Private ReadOnly entree, sortie As FileStream
+
+    Public Sub New()
+        File.Delete(Path.Combine(Racine, "LCD3"))
+        socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=COM3 pty,raw,echo=0,link=LCD3") With {.WorkingDirectory = Racine, .UseShellExecute = False})
+        While Not File.Exists(Path.Combine(Racine, "LCD3"))
+            Threading.Thread.Sleep(50)
+        End While
+        entree = New FileStream(Path.Combine(Racine, "LCD3"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
+        sortie = New FileStream(Path.Combine(Racine, "LCD3"), FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
+        Dim fil As New Threading.Thread(AddressOf Lire) With {.IsBackground = True}
+        fil.Start()
+    End Sub
+
+    Private Sub Lire()
+        Dim recu As String = ""
+        Dim entete As String = Nothing
+        Do
+            Dim octet As Integer = entree.ReadByte()
+            If octet < 0 Then Exit Do
+            recu &= ChrW(octet)
+            If recu.EndsWith("connect") Then
+                recu = ""
+                entete = Nothing
+                Repondre("connect", If(Muet, Nothing, "connect"))
+            ElseIf entete IsNot Nothing Then
+                If octet = 10 Then
+                    Repondre(entete, If(entete(10) = Bande, "erreur", entete))
+                    recu = ""
+                    entete = Nothing
+                End If
+            ElseIf recu = "disconn" Then
+                recu = ""
+                Repondre("disconn", "disconn")
+            ElseIf recu.Length = 12 Then
+                If recu(9) = "w"c And recu(10) <> "0"c Then
+                    entete = recu
+                ElseIf recu(9) = "r"c And recu(10) <> "0"c Then
+                    Repondre(recu, recu & New String("0"c, 256))
+                Else
+                    Repondre(recu, recu)
+                End If
+                recu = ""
+            End If
+        Loop
+    End Sub
+
+    Private Sub Repondre(ByVal commande As String, ByVal reponse As String)
+        SyncLock Recus
+            Recus.Add(commande)
+        End SyncLock
+        If reponse Is Nothing Then Exit Sub
+        Dim octets As Byte() = Text.Encoding.ASCII.GetBytes(reponse & ChrW(13))
+        sortie.Write(octets, 0, octets.Length)
+        sortie.Flush()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        socat.Kill()
+        socat.WaitForExit()
+    End Sub
+
+End Class
+
+''' <summary>The transfers when the display answers wrongly or not at all.</summary>
+Public Class AfficheurFautifTests
+
+    Private Shared Function ConfigCom3(ByVal nom As String) As Menu_General
+        Dim dossier As String = Config(nom, 1, 40)
+        For Each fichier As String In Directory.GetFiles(dossier, "*.bmp")
+            If Not {"0.bmp", "1.bmp", "1+.bmp", "40.bmp", "40+.bmp"}.Contains(Path.GetFileName(fichier)) Then File.Delete(fichier)
+        Next
+        RVProc.Put_Private_Profile_String("communication", "port", "COM3", RacineWindows & "\" & nom & "\SolriRen.ini")
+        Return Ouvrir(nom)
+    End Function
+
+    <Fact>
+    Public Sub UnEchoFauxFermeLePortEtLaPageSuivantePart()
+        Using afficheur As New AfficheurFautif()
+            Dim menu As Menu_General = ConfigCom3("fautif1")
+            Dim envois As Action() = {Sub() menu.downloadbuton.PerformClick(), Sub() menu.MenuItem10.PerformClick(),
+                                      Sub() menu.downloadbutontot.PerformClick(), Sub() menu.MenuItem4.PerformClick()}
+            For Each bande As Char In "38"
+                For envoi As Integer = 0 To 3
+                    afficheur.Bande = bande
+                    Messages.Clear()
+                    afficheur.Recus.Clear()
+                    Sur(envois(envoi))
+                    Assert.Contains("problème de communication", Messages)
+                    Assert.DoesNotContain("Veuillez vérifier que le port sélectionné est disponible", Messages)
+                    ' Sending all pages goes on with page 40 after page 1 failed.
+                    If envoi >= 2 Then Assert.Contains("trame__40w00", afficheur.Recus)
+                Next
+            Next
+            Sur(Sub() menu.Hide())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnConnectSansReponseFermeLePortDeLaLectureDeTout()
+        Using afficheur As New AfficheurFautif()
+            Dim menu As Menu_General = ConfigCom3("muet1")
+            Dim lu As String = Path.Combine(Racine, "muetlu1")
+            If Directory.Exists(lu) Then Directory.Delete(lu, True)
+            afficheur.Muet = True
+            Messages.Clear()
+            Saisie = "muetlu1"
+            Cliquer(menu.uploadbutontot)
+            Assert.Contains("Veuillez vérifier que le port sélectionné est disponible", Messages)
+            afficheur.Muet = False
+            Messages.Clear()
+            Cliquer(menu.uploadbuton)
+            Assert.Contains("trame__01r80", afficheur.Recus)
+            Assert.DoesNotContain("Veuillez vérifier que le port sélectionné est disponible", Messages)
+            Sur(Sub() menu.Hide())
+        End Using
     End Sub
 
 End Class

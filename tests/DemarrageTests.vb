@@ -73,6 +73,13 @@ Public Class DemarrageTests
         Assert.True(menu.editbuton.Enabled And menu.downloadbuton.Enabled And menu.ascenseur.Enabled)
         Assert.True(Sur(Function() Sombre(CType(menu.ImagePrincipale.Image, Bitmap), 10, 20)))
         Sur(Sub() menu.Hide())
+        ' A folder with neither Texte1.bmp nor 0.bmp is not opened.
+        Directory.CreateDirectory(Path.Combine(Racine, "vide1"))
+        Dim vide As Menu_General = Ouvrir("vide1")
+        Assert.Contains("Veuillez renseigner le chemin du dossier SVP", Messages)
+        Assert.Equal("Veuillez choisir une config SVP", vide.Etage.Text)
+        Assert.False(vide.editbuton.Enabled)
+        Sur(Sub() vide.Hide())
     End Sub
 
     <Fact>
@@ -94,6 +101,14 @@ Public Class DemarrageTests
         Dim remplacement As replacedirectory = Fenetre(Of replacedirectory)()
         Assert.Equal("nouveau1", remplacement.nomconfig.Text)
         Sur(Sub() remplacement.Hide())
+        ' A name that cannot be a folder, such as a file's, is said so.
+        Dim refus As Menu_General = Sur(Function() New Menu_General)
+        Sur(Sub() refus.Show())
+        Cliquer(refus.newbuton)
+        Sur(Sub() Fenetre(Of nouvconf)().nomconfig.Text = "SolriRen.ini")
+        Cliquer(Fenetre(Of nouvconf)().Button1)
+        Assert.Contains("Impossible de créer le dossier " & RacineWindows & "\SolriRen.ini", Messages)
+        Sur(Sub() Fenetre(Of nouvconf)().Hide())
     End Sub
 
     <Fact>
@@ -116,12 +131,23 @@ Public Class DemarrageTests
         Aller(menu, 42)
         Assert.True(Sur(Function() Sombre(CType(menu.Textebox1.Image, Bitmap), 3, 3)))
         Assert.True(Sur(Function() Sombre(CType(menu.PictureBox1.Image, Bitmap), 3, 3)))
+        ' A page whose "+" file is missing shows 0.bmp, whichever way it is reached.
+        File.Delete(Path.Combine(dossier, "41+.bmp"))
+        File.Delete(Path.Combine(dossier, "Texte3+.bmp"))
+        For Each chemin As Integer() In {({40, 41}), ({42, 41}), ({2, 3}), ({4, 3}), ({41, 41})}
+            Aller(menu, chemin(0))
+            If chemin(1) > chemin(0) Then Cliquer(menu.ascensup)
+            If chemin(1) < chemin(0) Then Cliquer(menu.ascensdown)
+            Assert.Equal("Image " & chemin(1).ToString("00"), menu.Etage.Text)
+            Assert.True(Sur(Function() Sombre(CType(menu.PictureBox1.Image, Bitmap), 3, 3)))
+        Next
         Sur(Sub() menu.Hide())
     End Sub
 
     <Fact>
     Public Sub PoliceMontreEtEnregistreLaPoliceDuDossier()
-        NouvelleConfig("police1")
+        ' Page 1 without its "+" file is shown with 0.bmp.
+        File.Delete(Path.Combine(NouvelleConfig("police1"), "Texte1+.bmp"))
         Dim menu As Menu_General = Ouvrir("police1")
         Cliquer(menu.policebutton)
         Dim police As Policeform = Fenetre(Of Policeform)()

@@ -49,8 +49,8 @@ Public Class EditionTests
         Assert.False(Sombre(grande, 300, 150))
         Assert.True(Sombre(petite, 20, 20))
         Assert.False(Sombre(petite, 100, 50))
-        ' Saving again replaces the files that are now there.
-        Glisser(menu.ImagePrincipale, 240, 120, 330, 170)
+        ' Saving again replaces the files that are now there; a drag up and left draws too.
+        Glisser(menu.ImagePrincipale, 330, 170, 240, 120)
         Sauver(menu)
         petite = LireImage(Path.Combine(Racine, "dessin1", "42.bmp"))
         Assert.True(Sombre(petite, 20, 20))

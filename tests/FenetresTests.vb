@@ -7,6 +7,8 @@ Public Class FenetresTests
     <Fact>
     Public Sub ImporterRemplaceLaPageParUnBmpChoisiALaRacine()
         Dim dossier As String = Config("import1", 40)
+        ' Page 1, a text page, without its "+" file: the window comes back on 0.bmp.
+        File.Delete(Path.Combine(dossier, "Texte1+.bmp"))
         Dim source As New Bitmap(200, 100)
         Using g As Graphics = Graphics.FromImage(source)
             g.Clear(Color.White)
@@ -49,13 +51,15 @@ Public Class FenetresTests
     End Sub
 
     <Fact>
-    Public Sub LaBibliothequeListeLImageUnEtRevientSurLeDossier()
-        Config("biblio1", 1)
+    Public Sub LaBibliothequeListeLesImagesDuDossierEtRevientSurLeDossier()
+        Dim dossier As String = Config("biblio1", 1)
+        File.Delete(Path.Combine(dossier, "Texte5.bmp"))
         Dim menu As Menu_General = Ouvrir("biblio1")
         Cliquer(menu.editbuton)
         Cliquer(menu.Bibliothèque)
         Dim biblio As Bibliotheque = Fenetre(Of Bibliotheque)()
-        Assert.Equal({"1"}, Sur(Function() biblio.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()))
+        Dim pages = Enumerable.Range(1, 41).Concat({44, 45, 46, 47, 48, 51, 56}).Concat(Enumerable.Range(70, 8)).Where(Function(p) p <> 5 And p <> 20)
+        Assert.Equal(pages.Select(Function(p) CStr(p)), Sur(Function() biblio.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()))
         Cliquer(biblio.Cancel)
         Dim retour As Menu_General = Fenetre(Of Menu_General)()
         Assert.Equal(RacineWindows & "\biblio1", retour.chemindossier.Text)
@@ -66,7 +70,7 @@ Public Class FenetresTests
 
     <Fact>
     Public Sub LaPoliceAnnuleeNEcritRien()
-        Config("police2")
+        File.Delete(Path.Combine(Config("police2"), "Texte1+.bmp"))
         Dim menu As Menu_General = Ouvrir("police2")
         Cliquer(menu.policebutton)
         Dim police As Policeform = Fenetre(Of Policeform)()
