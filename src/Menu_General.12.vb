@@ -1047,7 +1047,7 @@ Partial Public Class Menu_General
             Dim copieparameterfich As New Menu_General
             ' With no folder name given, the first page of the folder currently shown is prepared
             ' on a separate Menu_General instance. That is Texte1.bmp and its "+" copy when
-            ' Texte1.bmp exists, otherwise 0.bmp for both views.
+            ' both exist, otherwise 0.bmp for both views.
             chainestr0 = chemindossier.Text + "\Texte1.bmp"
             reaffichage = chemindossier.Text + "\Texte1+.bmp"
             reaffichage2 = chemindossier.Text + "\0.bmp"
@@ -1063,7 +1063,7 @@ Partial Public Class Menu_General
             copieparameterfich.importimage.Enabled = True
             copieparameterfich.settingsbuton.Enabled = True
 
-            If System.IO.File.Exists(chainestr0) Then
+            If System.IO.File.Exists(chainestr0) And System.IO.File.Exists(reaffichage) Then
                 copieparameterfich.chemindossier.Text = chemindossier.Text
                 copieparameterfich.ImagePrincipale.Image = Nothing
                 copieparameterfich.PictureBox1.Image = Nothing
@@ -1095,7 +1095,7 @@ exit0:
         'reload----------------------------------------
         Dim reaffichage0, reaffichage10, reaffichage20 As String
         ' The reload uses chemindossier.Text, the folder this form already shows. It loads
-        ' Texte1.bmp and Texte1+.bmp when Texte1.bmp is present, and 0.bmp otherwise.
+        ' Texte1.bmp and Texte1+.bmp when both are present, and 0.bmp otherwise.
         reaffichage0 = chemindossier.Text + "\Texte1.bmp"
         reaffichage10 = chemindossier.Text + "\Texte1+.bmp"
         reaffichage20 = chemindossier.Text + "\0.bmp"
@@ -1130,7 +1130,7 @@ exit0:
         editemptycircle1.Visible = False
         editfullcircle1.Visible = False
 
-        If System.IO.File.Exists(reaffichage0) Then
+        If System.IO.File.Exists(reaffichage0) And System.IO.File.Exists(reaffichage10) Then
             solriren1.chemindossier.Text = chemindossier.Text
             solriren1.fleche3.Visible = (False)
             solriren1.ImagePrincipale.Image = Nothing
