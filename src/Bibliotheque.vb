@@ -46,8 +46,8 @@ Public Class Bibliotheque
 
             imageselectionport = chemin.Text & "\" & 1 & "0.bmp"
 
-            ' Trim lets a padded " T" still count as a text image. Any other value loads the
-            ' button bitmap 1.bmp instead of Texte1.bmp.
+            ' Trim lets a padded " T" still count as a text image. Any other value lists the
+            ' button bitmap <n>.bmp instead of Texte<n>.bmp.
             If Trim(imagetype) = "T" Then
 
                 imagepp = chemin.Text & "\" & "Texte" & i & ".bmp" 'Image principale

@@ -64,7 +64,7 @@ Partial Public Class Menu_General
             Etage.Text = "Image " & ascenseur.Value
         End If
         ' The band data is taken from the plain image in PictureBox1, while ImagePrincipale shows
-        ' the "+" image. A page without either file falls back to 0.bmp in both boxes and is
+        ' the "+" image. A page missing either file falls back to 0.bmp in both boxes and is
         ' then not transferred.
         If File.Exists(nomimage) And File.Exists(nomimage2) Then
             ImagePrincipale.Image = System.Drawing.Image.FromFile(nomimage2)
