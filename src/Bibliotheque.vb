@@ -35,16 +35,14 @@ Public Class Bibliotheque
 
         Call Get_Private_Profile_String("General", "NbImage", 77, NbImage, chemin.Text & "\SolriRen.ini") 'Récupéreation du nombre total d'images
 
+        imageselectionport = chemin.Text & "\" & 1 & "0.bmp"
+
         ' Each image up to NbImage whose file of its type is in the folder is listed.
         For i = 1 To Val(NbImage)
             Call Get_Private_Profile_String("Image" & Trim(Str(i)), "ImageType", "T", imagetype, chemin.Text & "\SolriRen.ini") 'Récupération du type d'images
             ' Str puts a leading space before positive numbers, so an imagetype of "T" gives "T-
             ' 1".
             typ = Mid(imagetype, 1, 1) & "-" & Str(Len(imagetype)) 'Récupère le type d'images
-
-
-
-            imageselectionport = chemin.Text & "\" & 1 & "0.bmp"
 
             ' Trim lets a padded " T" still count as a text image. Any other value lists the
             ' button bitmap <n>.bmp instead of Texte<n>.bmp.

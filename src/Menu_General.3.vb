@@ -275,7 +275,7 @@ Partial Public Class Menu_General
                 gfx = ImagePrincipale.CreateGraphics
                 ' The box starts at the smaller corner, so a drag left or up draws too. An
                 ' anchor of (50,40) and a release at (20,60) give a box at (20,40), 30 by 20.
-                gfx.DrawRectangle(ThePen, Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.DrawRectangle(ThePen, Cadre(PreviousPoint, myPoint))
                 gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
@@ -301,7 +301,7 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillRectangle(New SolidBrush(Color.Black), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.FillRectangle(New SolidBrush(Color.Black), Cadre(PreviousPoint, myPoint))
                 gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
@@ -325,7 +325,7 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillRectangle(New SolidBrush(Color.White), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.FillRectangle(New SolidBrush(Color.White), Cadre(PreviousPoint, myPoint))
                 gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
@@ -352,7 +352,7 @@ Partial Public Class Menu_General
                 ' The ellipse fits the box from the anchor to the release point. A drag from
                 ' (10,10) to (110,60) gives a 100 by 50 ellipse, not a circle centred on the
                 ' anchor.
-                gfx.DrawEllipse(ThePen, Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.DrawEllipse(ThePen, Cadre(PreviousPoint, myPoint))
                 gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
@@ -376,7 +376,7 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillEllipse(New SolidBrush(Color.Black), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.FillEllipse(New SolidBrush(Color.Black), Cadre(PreviousPoint, myPoint))
                 gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
@@ -400,7 +400,7 @@ Partial Public Class Menu_General
                 Dim gfx As Graphics
                 Dim myPoint As New Point(e.X, e.Y)
                 gfx = ImagePrincipale.CreateGraphics
-                gfx.FillEllipse(New SolidBrush(Color.White), Math.Min(PreviousPoint.X, myPoint.X), Math.Min(PreviousPoint.Y, myPoint.Y), Math.Abs(myPoint.X - PreviousPoint.X), Math.Abs(myPoint.Y - PreviousPoint.Y))
+                gfx.FillEllipse(New SolidBrush(Color.White), Cadre(PreviousPoint, myPoint))
                 gfx.Dispose()
                 PreviousPoint = myPoint
                 ImagePrincipale.Cursor = Cursors.Default
@@ -415,6 +415,14 @@ Partial Public Class Menu_General
 
     End Sub
 
+
+    ''' <summary>
+    ''' The box of a shape dragged from a to b, from its smaller corner, whichever way the drag
+    ''' runs.
+    ''' </summary>
+    Private Shared Function Cadre(ByVal a As Point, ByVal b As Point) As Rectangle
+        Return New Rectangle(Math.Min(a.X, b.X), Math.Min(a.Y, b.Y), Math.Abs(b.X - a.X), Math.Abs(b.Y - a.Y))
+    End Function
 
     'Gestions diverses/visibilité des autres menus (edit/aide/historique) 
     Public Sub editpencil1_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles editpencil1.Click
