@@ -12,10 +12,7 @@ Public Class LiaisonAfficheur
     Private ReadOnly lignes As New List(Of String)
 
     Public Sub New()
-        socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=COM1 pty,raw,echo=0,link=LCD") With {.WorkingDirectory = Racine, .UseShellExecute = False})
-        While Not File.Exists(Path.Combine(Racine, "LCD"))
-            Threading.Thread.Sleep(50)
-        End While
+        socat = Paire("COM1", "LCD")
         Dim lancement As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Afficheur.exe") & """ LCD") With {
             .WorkingDirectory = Racine, .UseShellExecute = False, .RedirectStandardOutput = True}
         afficheur = Process.Start(lancement)
@@ -26,6 +23,19 @@ Public Class LiaisonAfficheur
                                                  End Sub
         afficheur.BeginOutputReadLine()
     End Sub
+
+    ''' <summary>
+    ''' Starts a socat pty pair whose ends are linked as port and lien in the install root, once a
+    ''' link left by a pair stopped before is gone, and waits for the link lien.
+    ''' </summary>
+    Public Shared Function Paire(ByVal port As String, ByVal lien As String) As Process
+        File.Delete(Path.Combine(Racine, lien))
+        Dim socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & lien) With {.WorkingDirectory = Racine, .UseShellExecute = False})
+        While Not File.Exists(Path.Combine(Racine, lien))
+            Threading.Thread.Sleep(50)
+        End While
+        Return socat
+    End Function
 
     ''' <summary>The lines printed since the last call.</summary>
     Public Function Lire() As List(Of String)
@@ -159,7 +169,6 @@ Public Class AfficheurTests
         Cliquer(Fenetre(Of Menu_General)().uploadbutontot)
         Cliquer(Fenetre(Of remplacerrepertoire2)().OkButton)
         Assert.True(Sombre(LireImage(Path.Combine(lu, "40.bmp")), 12, 5))
-
         Sur(Sub() Fenetre(Of Menu_General)().Hide())
     End Sub
 
@@ -252,11 +261,7 @@ Public Class AfficheurFautif
     Private ReadOnly entree, sortie As FileStream
 
     Public Sub New()
-        File.Delete(Path.Combine(Racine, "LCD3"))
-        socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=COM3 pty,raw,echo=0,link=LCD3") With {.WorkingDirectory = Racine, .UseShellExecute = False})
-        While Not File.Exists(Path.Combine(Racine, "LCD3"))
-            Threading.Thread.Sleep(50)
-        End While
+        socat = LiaisonAfficheur.Paire("COM3", "LCD3")
         entree = New FileStream(Path.Combine(Racine, "LCD3"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
         sortie = New FileStream(Path.Combine(Racine, "LCD3"), FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
         Dim fil As New Threading.Thread(AddressOf Lire) With {.IsBackground = True}
