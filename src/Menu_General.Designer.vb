@@ -57,5 +57,9 @@ Partial Class Menu_General
     Friend WithEvents image2tierscheck As System.Windows.Forms.CheckBox
     Friend WithEvents importimage As System.Windows.Forms.Button
     Friend WithEvents policebutton As System.Windows.Forms.Button
+    Friend WithEvents uploadbutontot As System.Windows.Forms.Button
+    Friend WithEvents editerase2 As System.Windows.Forms.Button
+    Friend WithEvents MSComm2 As AxMSCommLib.AxMSComm
+    Friend WithEvents fleche3 As System.Windows.Forms.PictureBox
 
 End Class
