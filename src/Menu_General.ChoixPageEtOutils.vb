@@ -2,9 +2,6 @@ Imports System.IO
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
 
     ''' <summary>
     ''' Moves to the next page, stopping at 77, then reloads the page type from SolriRen.ini and

@@ -1,11 +1,3 @@
-Imports System.Web
-Imports System.Web.Services
-Imports System.Web.Services.Protocols
-Imports CommBase
-Imports System.DirectoryServices
-
-Imports System.Drawing.Drawing2D
-
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form
 

@@ -1,7 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports System.Web.Services
-Imports CommBase
 Imports System.IO
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form

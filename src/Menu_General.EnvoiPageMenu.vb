@@ -1,5 +1,4 @@
 Imports System.IO
-Imports Microsoft.Win32
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form
 #Region "PROCEDURES"

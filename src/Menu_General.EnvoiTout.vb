@@ -1,9 +1,4 @@
 Imports System.IO
-Imports Microsoft.VisualBasic
-Imports Microsoft.Win32
-Imports MSCommLib
-Imports AxMSCommLib
-Imports System.Threading
 
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form

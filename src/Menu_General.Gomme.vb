@@ -1,13 +1,6 @@
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form
 
-
-#Region " Windows Form Designer support "
-
-
-#End Region
-
-
     ''' <summary>
     ''' Selecting the eraser. Each tool is a pair of buttons: the "1" button shows the tool
     ''' unselected and the "2" button shows it selected. Exactly one button of each pair is left

@@ -1,9 +1,3 @@
-Imports System.Math
-Imports Microsoft.Win32
-Imports RVstruct
-Imports System.IO
-Imports System.IO.Ports
-Imports System.Security.Cryptography
 Partial Public Class Menu_General
     Inherits System.Windows.Forms.Form
 

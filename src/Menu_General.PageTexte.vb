@@ -1,8 +1,4 @@
-Imports System.DirectoryServices
-Imports MSCommLib
 Imports System.IO
-Imports System.Drawing.Imaging
-Imports System.Drawing.Drawing2D
 Partial Public Class Menu_General
 
     Inherits System.Windows.Forms.Form

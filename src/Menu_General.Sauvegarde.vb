@@ -1,5 +1,3 @@
-Imports CommBase
-Imports System.Resources
 Imports System.IO
 
 

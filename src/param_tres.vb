@@ -1,8 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports Microsoft.VisualBasic
-Imports System
-Imports System.IO
 
 ''' <summary>
 ''' Dialog for the port choice and display settings. It saves them to SolriRen.ini and pushes

@@ -1,7 +1,3 @@
-Imports System.Environment
-Imports SolriRen.nouvconf
-Imports System.IO
-
 Partial Public Class replacedirectory
     Inherits System.Windows.Forms.Form
 

@@ -1,7 +1,5 @@
 Imports VB = Microsoft.VisualBasic
 Imports System.IO
-Imports System.Drawing
-Imports System.Drawing.Imaging
 Partial Public Class replacefile
     Inherits System.Windows.Forms.Form
 
