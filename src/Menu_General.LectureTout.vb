@@ -8,7 +8,6 @@ Partial Public Class Menu_General
         Dim tableaurecup5, tableaurecup6, tableaurecup7, tableaurecup8, cheminfichimage As String
         Dim cheminfichierreg As String
         Dim typetrame As String
-        Dim cheminfichimage1 As Bitmap
         Dim os As String
         Dim os1 As String
         Dim os2 As String

@@ -135,7 +135,6 @@ Public Class configuration
             newtexte = Menu_General.chemindossier.Text & "\" & "Texte" & Menu_General.ascenseur.Value & "+.bmp"
             Dim NbImage As String
             Dim imagetype As String
-            Dim imageselectionport As String
             Dim port As String
             Dim typ As String
 

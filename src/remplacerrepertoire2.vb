@@ -142,8 +142,6 @@ Public Class remplacerrepertoire2
 
         i = 1
 
-        Dim objet1 As System.Drawing.Bitmap
-
         Do Until i = 77 + 1
 
             ' Screens 20, 42-43, 49-50, 52-55 and 57-69 are never read from the display. These
