@@ -96,10 +96,8 @@ Partial Public Class Menu_General
 
             Dim myColor As Color
             Dim desti As String
-            Dim desti2 As String
             Dim fin As Integer
             Dim resultat As String
-            Dim myStreamWriter As StreamWriter
             ' Arrays are declared by upper bound, so pixels(128, 64) has 129 by 65 cells. Each
             ' block fills only the eight rows of its own strip.
             Dim pixels(128, 64) As Integer
@@ -118,14 +116,6 @@ Partial Public Class Menu_General
             Dim Tableau_pixels7(128) As String
             Dim pixels8(128, 64) As Integer
             Dim Tableau_pixels8(128) As String
-            Dim s As String
-            Dim s2 As String
-            Dim s3 As String
-            Dim s4 As String
-            Dim s5 As String
-            Dim s6 As String
-            Dim s7 As String
-            Dim s8 As String
             Dim enregistrement1 As StreamWriter
             Dim enregistrement2 As StreamWriter
             Dim enregistrement3 As StreamWriter
@@ -202,7 +192,7 @@ Partial Public Class Menu_General
                     ' Packs one column of eight rows into a byte, with the strip's top row in bit
                     ' 0. Example: set pixels in rows 0 and 3 give 1 + 8 = 9, and all eight rows
                     ' set give 255.
-                    fin = CInt(pixels(x, 0) + pixels(x, 1) * 2 + pixels(x, 2) * 4 + pixels(x, 3) * 8 + pixels(x, 4) * 16 + pixels(x, 5) * 32 + pixels(x, 6) * 64 + pixels(x, 7) * 128)
+                    fin = pixels(x, 0) + pixels(x, 1) * 2 + pixels(x, 2) * 4 + pixels(x, 3) * 8 + pixels(x, 4) * 16 + pixels(x, 5) * 32 + pixels(x, 6) * 64 + pixels(x, 7) * 128
                     ' Hex adds no leading zero, so 9 becomes "9" and is padded to "09" below. 255
                     ' gives "FF", so each column always takes exactly two characters. A 128-wide
                     ' strip writes 256 characters and then a line break; a 96-wide strip writes
@@ -238,7 +228,7 @@ Partial Public Class Menu_General
                 Next
                 y = 0
                 For x = 0 To 95
-                    fin = CInt(pixels(x, 0) + pixels(x, 1) * 2 + pixels(x, 2) * 4 + pixels(x, 3) * 8 + pixels(x, 4) * 16 + pixels(x, 5) * 32 + pixels(x, 6) * 64 + pixels(x, 7) * 128)
+                    fin = pixels(x, 0) + pixels(x, 1) * 2 + pixels(x, 2) * 4 + pixels(x, 3) * 8 + pixels(x, 4) * 16 + pixels(x, 5) * 32 + pixels(x, 6) * 64 + pixels(x, 7) * 128
                     resultat = Hex(fin)
                     Tableau_pixels(x) = resultat
                     If resultat.Length = 2 Then
@@ -279,7 +269,7 @@ Partial Public Class Menu_General
                 Next
                 y = 0
                 For x = 0 To 127
-                    fin = CInt(pixels2(x, 8) + pixels2(x, 9) * 2 + pixels2(x, 10) * 4 + pixels2(x, 11) * 8 + pixels2(x, 12) * 16 + pixels2(x, 13) * 32 + pixels2(x, 14) * 64 + pixels2(x, 15) * 128)
+                    fin = pixels2(x, 8) + pixels2(x, 9) * 2 + pixels2(x, 10) * 4 + pixels2(x, 11) * 8 + pixels2(x, 12) * 16 + pixels2(x, 13) * 32 + pixels2(x, 14) * 64 + pixels2(x, 15) * 128
                     resultat = Hex(fin)
                     Tableau_pixels2(x) = resultat
                     If resultat.Length = 2 Then
@@ -313,7 +303,7 @@ Partial Public Class Menu_General
                 Next
                 y = 0
                 For x = 0 To 95
-                    fin = CInt(pixels2(x, 8) + pixels2(x, 9) * 2 + pixels2(x, 10) * 4 + pixels2(x, 11) * 8 + pixels2(x, 12) * 16 + pixels2(x, 13) * 32 + pixels2(x, 14) * 64 + pixels2(x, 15) * 128)
+                    fin = pixels2(x, 8) + pixels2(x, 9) * 2 + pixels2(x, 10) * 4 + pixels2(x, 11) * 8 + pixels2(x, 12) * 16 + pixels2(x, 13) * 32 + pixels2(x, 14) * 64 + pixels2(x, 15) * 128
                     resultat = Hex(fin)
                     Tableau_pixels2(x) = resultat
                     If resultat.Length = 2 Then
@@ -354,7 +344,7 @@ Partial Public Class Menu_General
                 Next
                 y = 16
                 For x = 0 To 127
-                    fin = CInt(pixels3(x, 16) + pixels3(x, 17) * 2 + pixels3(x, 18) * 4 + pixels3(x, 19) * 8 + pixels3(x, 20) * 16 + pixels3(x, 21) * 32 + pixels3(x, 22) * 64 + pixels3(x, 23) * 128)
+                    fin = pixels3(x, 16) + pixels3(x, 17) * 2 + pixels3(x, 18) * 4 + pixels3(x, 19) * 8 + pixels3(x, 20) * 16 + pixels3(x, 21) * 32 + pixels3(x, 22) * 64 + pixels3(x, 23) * 128
                     resultat = Hex(fin)
                     Tableau_pixels3(x) = resultat
                     If resultat.Length = 2 Then
@@ -388,7 +378,7 @@ Partial Public Class Menu_General
                 Next
                 y = 16
                 For x = 0 To 95
-                    fin = CInt(pixels3(x, 16) + pixels3(x, 17) * 2 + pixels3(x, 18) * 4 + pixels3(x, 19) * 8 + pixels3(x, 20) * 16 + pixels3(x, 21) * 32 + pixels3(x, 22) * 64 + pixels3(x, 23) * 128)
+                    fin = pixels3(x, 16) + pixels3(x, 17) * 2 + pixels3(x, 18) * 4 + pixels3(x, 19) * 8 + pixels3(x, 20) * 16 + pixels3(x, 21) * 32 + pixels3(x, 22) * 64 + pixels3(x, 23) * 128
                     resultat = Hex(fin)
                     Tableau_pixels3(x) = resultat
                     If resultat.Length = 2 Then
@@ -429,7 +419,7 @@ Partial Public Class Menu_General
                 Next
                 y = 24
                 For x = 0 To 127
-                    fin = CInt(pixels4(x, 24) + pixels4(x, 25) * 2 + pixels4(x, 26) * 4 + pixels4(x, 27) * 8 + pixels4(x, 28) * 16 + pixels4(x, 29) * 32 + pixels4(x, 30) * 64 + pixels4(x, 31) * 128)
+                    fin = pixels4(x, 24) + pixels4(x, 25) * 2 + pixels4(x, 26) * 4 + pixels4(x, 27) * 8 + pixels4(x, 28) * 16 + pixels4(x, 29) * 32 + pixels4(x, 30) * 64 + pixels4(x, 31) * 128
                     resultat = Hex(fin)
                     Tableau_pixels4(x) = resultat
                     If resultat.Length = 2 Then
@@ -463,7 +453,7 @@ Partial Public Class Menu_General
                 Next
                 y = 24
                 For x = 0 To 95
-                    fin = CInt(pixels4(x, 24) + pixels4(x, 25) * 2 + pixels4(x, 26) * 4 + pixels4(x, 27) * 8 + pixels4(x, 28) * 16 + pixels4(x, 29) * 32 + pixels4(x, 30) * 64 + pixels4(x, 31) * 128)
+                    fin = pixels4(x, 24) + pixels4(x, 25) * 2 + pixels4(x, 26) * 4 + pixels4(x, 27) * 8 + pixels4(x, 28) * 16 + pixels4(x, 29) * 32 + pixels4(x, 30) * 64 + pixels4(x, 31) * 128
                     resultat = Hex(fin)
                     Tableau_pixels4(x) = resultat
                     If resultat.Length = 2 Then
@@ -504,7 +494,7 @@ Partial Public Class Menu_General
                 Next
                 y = 32
                 For x = 0 To 127
-                    fin = CInt(pixels5(x, 32) + pixels5(x, 33) * 2 + pixels5(x, 34) * 4 + pixels5(x, 35) * 8 + pixels5(x, 36) * 16 + pixels5(x, 37) * 32 + pixels5(x, 38) * 64 + pixels5(x, 39) * 128)
+                    fin = pixels5(x, 32) + pixels5(x, 33) * 2 + pixels5(x, 34) * 4 + pixels5(x, 35) * 8 + pixels5(x, 36) * 16 + pixels5(x, 37) * 32 + pixels5(x, 38) * 64 + pixels5(x, 39) * 128
                     resultat = Hex(fin)
                     Tableau_pixels5(x) = resultat
                     If resultat.Length = 2 Then
@@ -538,7 +528,7 @@ Partial Public Class Menu_General
                 Next
                 y = 32
                 For x = 0 To 95
-                    fin = CInt(pixels5(x, 32) + pixels5(x, 33) * 2 + pixels5(x, 34) * 4 + pixels5(x, 35) * 8 + pixels5(x, 36) * 16 + pixels5(x, 37) * 32 + pixels5(x, 38) * 64 + pixels5(x, 39) * 128)
+                    fin = pixels5(x, 32) + pixels5(x, 33) * 2 + pixels5(x, 34) * 4 + pixels5(x, 35) * 8 + pixels5(x, 36) * 16 + pixels5(x, 37) * 32 + pixels5(x, 38) * 64 + pixels5(x, 39) * 128
                     resultat = Hex(fin)
                     Tableau_pixels5(x) = resultat
                     If resultat.Length = 2 Then
@@ -580,7 +570,7 @@ Partial Public Class Menu_General
                 Next
                 y = 40
                 For x = 0 To 127
-                    fin = CInt(pixels6(x, 40) + pixels6(x, 41) * 2 + pixels6(x, 42) * 4 + pixels6(x, 43) * 8 + pixels6(x, 44) * 16 + pixels6(x, 45) * 32 + pixels6(x, 46) * 64 + pixels6(x, 47) * 128)
+                    fin = pixels6(x, 40) + pixels6(x, 41) * 2 + pixels6(x, 42) * 4 + pixels6(x, 43) * 8 + pixels6(x, 44) * 16 + pixels6(x, 45) * 32 + pixels6(x, 46) * 64 + pixels6(x, 47) * 128
                     resultat = Hex(fin)
                     Tableau_pixels6(x) = resultat
                     If resultat.Length = 2 Then
@@ -616,7 +606,7 @@ Partial Public Class Menu_General
                 Next
                 y = 40
                 For x = 0 To 95
-                    fin = CInt(pixels6(x, 40) + pixels6(x, 41) * 2 + pixels6(x, 42) * 4 + pixels6(x, 43) * 8 + pixels6(x, 44) * 16 + pixels6(x, 45) * 32 + pixels6(x, 46) * 64 + pixels6(x, 47) * 128)
+                    fin = pixels6(x, 40) + pixels6(x, 41) * 2 + pixels6(x, 42) * 4 + pixels6(x, 43) * 8 + pixels6(x, 44) * 16 + pixels6(x, 45) * 32 + pixels6(x, 46) * 64 + pixels6(x, 47) * 128
                     resultat = Hex(fin)
                     Tableau_pixels6(x) = resultat
                     If resultat.Length = 2 Then
@@ -658,7 +648,7 @@ Partial Public Class Menu_General
                 Next
                 y = 48
                 For x = 0 To 127
-                    fin = CInt(pixels7(x, 48) + pixels7(x, 49) * 2 + pixels7(x, 50) * 4 + pixels7(x, 51) * 8 + pixels7(x, 52) * 16 + pixels7(x, 53) * 32 + pixels7(x, 54) * 64 + pixels7(x, 55) * 128)
+                    fin = pixels7(x, 48) + pixels7(x, 49) * 2 + pixels7(x, 50) * 4 + pixels7(x, 51) * 8 + pixels7(x, 52) * 16 + pixels7(x, 53) * 32 + pixels7(x, 54) * 64 + pixels7(x, 55) * 128
                     resultat = Hex(fin)
                     Tableau_pixels7(x) = resultat
                     If resultat.Length = 2 Then
@@ -694,7 +684,7 @@ Partial Public Class Menu_General
                 Next
                 y = 48
                 For x = 0 To 95
-                    fin = CInt(pixels7(x, 48) + pixels7(x, 49) * 2 + pixels7(x, 50) * 4 + pixels7(x, 51) * 8 + pixels7(x, 52) * 16 + pixels7(x, 53) * 32 + pixels7(x, 54) * 64 + pixels7(x, 55) * 128)
+                    fin = pixels7(x, 48) + pixels7(x, 49) * 2 + pixels7(x, 50) * 4 + pixels7(x, 51) * 8 + pixels7(x, 52) * 16 + pixels7(x, 53) * 32 + pixels7(x, 54) * 64 + pixels7(x, 55) * 128
                     resultat = Hex(fin)
                     Tableau_pixels7(x) = resultat
                     If resultat.Length = 2 Then
@@ -739,7 +729,7 @@ Partial Public Class Menu_General
                 Next
                 y = 56
                 For x = 0 To 127
-                    fin = CInt(pixels8(x, 56) + pixels8(x, 57) * 2 + pixels8(x, 58) * 4 + pixels8(x, 59) * 8 + pixels8(x, 60) * 16 + pixels8(x, 61) * 32 + pixels8(x, 62) * 64 + pixels8(x, 63) * 128)
+                    fin = pixels8(x, 56) + pixels8(x, 57) * 2 + pixels8(x, 58) * 4 + pixels8(x, 59) * 8 + pixels8(x, 60) * 16 + pixels8(x, 61) * 32 + pixels8(x, 62) * 64 + pixels8(x, 63) * 128
                     resultat = Hex(fin)
                     Tableau_pixels8(x) = resultat
                     If resultat.Length = 2 Then
@@ -774,7 +764,7 @@ Partial Public Class Menu_General
                 Next
                 y = 56
                 For x = 0 To 95
-                    fin = CInt(pixels8(x, 56) + pixels8(x, 57) * 2 + pixels8(x, 58) * 4 + pixels8(x, 59) * 8 + pixels8(x, 60) * 16 + pixels8(x, 61) * 32 + pixels8(x, 62) * 64 + pixels8(x, 63) * 128)
+                    fin = pixels8(x, 56) + pixels8(x, 57) * 2 + pixels8(x, 58) * 4 + pixels8(x, 59) * 8 + pixels8(x, 60) * 16 + pixels8(x, 61) * 32 + pixels8(x, 62) * 64 + pixels8(x, 63) * 128
                     resultat = Hex(fin)
                     Tableau_pixels8(x) = resultat
                     If resultat.Length = 2 Then

@@ -6,16 +6,8 @@ Partial Public Class Menu_General
 
     Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
         'LCD
-        Dim j As String
-        Dim m_chemintout As String
         Dim ImageType As String
-        Dim Entite As String
-        Dim EntitePlus As String
-        Dim NombreImages As String
-        Dim variable_int As Integer
-        Dim ScrutationNombreImage As String
-        Dim Timeout As String
-        Dim CFGPOSER As String
+        Dim CheminImage As String
 
         'desactive tous les boutons de la ihm
         downloadbuton.Enabled = False
@@ -52,32 +44,11 @@ Partial Public Class Menu_General
 
 
         'telechargement LCD
-        Dim Creation As String
-        Dim Ouverture As String
 
         'LCD
-        Dim Fichier As String
-        Dim Dossier As String
-        Dim NumeroImageEncours As Integer
-        Dim g_str_cheminplus_bmp As String
-        Dim CheminBmpLCDEnCours As String
-        Dim CheminBmpLCDPremiereImage As String
-        Dim CheminFichierIni As String
         Dim Exception As Exception
         'LCD
-        Dim TailleChaine As Integer
-        Dim CheminBMP As String
-        Dim CheminRepertoire As String
-        Dim Entite2 As String
         Dim Image As Bitmap
-        Dim NomFichierBinaire1 As String
-        Dim NomFichierBinaire2 As String
-        Dim NomFichierBinaire3 As String
-        Dim NomFichierBinaire4 As String
-        Dim NomFichierBinaire5 As String
-        Dim NomFichierBinaire6 As String
-        Dim NomFichierBinaire7 As String
-        Dim NomFichierBinaire8 As String
         Dim CouleurPixel As Color
         Dim PlateformeVersion As String
         Dim PlateformeNom As String
@@ -90,14 +61,14 @@ Partial Public Class Menu_General
         Dim CheminFichierbin6 As String
         Dim CheminFichierbin7 As String
         Dim CheminFichierbin8 As String
-        Dim SWTutu1 As StreamWriter
-        Dim SWTutu2 As StreamWriter
-        Dim SWTutu3 As StreamWriter
-        Dim SWTutu4 As StreamWriter
-        Dim SWTutu5 As StreamWriter
-        Dim SWTutu6 As StreamWriter
-        Dim SWTutu7 As StreamWriter
-        Dim SWTutu8 As StreamWriter
+        Dim EcritureTableau1 As StreamWriter
+        Dim EcritureTableau2 As StreamWriter
+        Dim EcritureTableau3 As StreamWriter
+        Dim EcritureTableau4 As StreamWriter
+        Dim EcritureTableau5 As StreamWriter
+        Dim EcritureTableau6 As StreamWriter
+        Dim EcritureTableau7 As StreamWriter
+        Dim EcritureTableau8 As StreamWriter
         Dim ligne1(,) As Integer
         Dim Chaine1() As String
         Dim ligne2(,) As Integer
@@ -118,19 +89,13 @@ Partial Public Class Menu_General
         Dim Poids As Integer
         Dim Hexa As String
         Dim K As Integer
-        Dim J1 As Integer
         Dim Y As Integer
         Dim X As Integer
-        Dim EnvoiFrance As String
+        Dim Purge As String
         Dim Reception As String
-        Dim EnvoiFrance2 As String
-        Dim ENVOI_LCD As String
         Dim TimeOutVariable As Object
         Dim HeureDebut As Object
-        Dim NombreImage As String
         Dim I As Integer
-        Dim RechercheImage As String
-        Dim RechercheImage2 As String
 
         Try
             ' Only COM1 to COM4 are recognised. Any other text leaves PortSelectionné with the
@@ -148,7 +113,7 @@ Partial Public Class Menu_General
                 ' Errors while setting up the port are swallowed here and only show up when the
                 ' port is opened later. The settings are 38400 baud, no parity, 8 data bits, 1
                 ' stop bit.
-                MSComm2.CommPort = CShort(PortSelectionné)
+                MSComm2.CommPort = PortSelectionné
                 MSComm2.Settings = "38400,N,8,1"
                 MSComm2.RThreshold = 1
             Catch Exception
@@ -199,33 +164,27 @@ Partial Public Class Menu_General
                     I += 1
                 End If
 
-                Call Get_Private_Profile_String("General", "NbImage", CStr(77), NombreImage, chemindossier.Text + "\SolriRen.ini")
                 ' Str puts a leading space before a positive number, so Trim is needed to build
                 ' the section name "Image5" rather than "Image 5".
                 Call Get_Private_Profile_String("Image" + Trim(Str(I)), "ImageType", "T", ImageType, chemindossier.Text + "\SolriRen.ini")
-                Entite = Mid(ImageType, 1, 1) + "-" + Str(Len(ImageType))
                 ' An image whose section has no ImageType key gets the default "T" and is looked
                 ' up as "TexteN.bmp"; only "B" selects "N.bmp". Trim lets a value padded with
                 ' spaces still match.
                 If Trim(ImageType) = "B" Then
-                    CFGPOSER = chemindossier.Text + "\" + CStr(I) + ".bmp"
-                    CheminBMP = chemindossier.Text + "\" + CStr(I) + "+.bmp"
+                    CheminImage = chemindossier.Text + "\" + CStr(I) + ".bmp"
                 Else
-                    CFGPOSER = chemindossier.Text + "\Texte" + CStr(I) + ".bmp"
-                    CheminBMP = chemindossier.Text + "\Texte" + CStr(I) + "+.bmp"
+                    CheminImage = chemindossier.Text + "\Texte" + CStr(I) + ".bmp"
                 End If
 
-                Creation = chemindossier.Text + "\0.bmp"
-                j = Directory.GetCurrentDirectory
                 ' When the selected bitmap does not exist, that number is skipped with no message
                 ' and nothing is sent for it.
-                If System.IO.File.Exists(CFGPOSER) Then
+                If System.IO.File.Exists(CheminImage) Then
 
                     ' FromFile keeps the bitmap file open for as long as the image is alive, and
                     ' the image stays in PictureBox1 after this iteration. Conversion and sending
                     ' both read the bitmap through PictureBox1.Image, so this assignment must come
                     ' before them.
-                    PictureBox1.Image = System.Drawing.Bitmap.FromFile(CFGPOSER)
+                    PictureBox1.Image = System.Drawing.Bitmap.FromFile(CheminImage)
 
                     PlateformeVersion = System.Environment.OSVersion.ToString
                     PlateformeNom = "Program Files"
@@ -274,12 +233,12 @@ Partial Public Class Menu_General
                     ' With the delete above, this file ends up holding one line: the 128 or 96 hex
                     ' pairs of this page followed by a line break. After the loop, each tableau
                     ' file holds the page of the last image that was converted.
-                    SWTutu1 = New StreamWriter(CheminFichierbin1, True)
+                    EcritureTableau1 = New StreamWriter(CheminFichierbin1, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
                     ' Only a width of exactly 128 takes the 128-column path; every other width is
                     ' read as 96 columns. The bitmap must be at least 96 wide and 64 high, or
                     ' GetPixel throws and the outer Catch stops the remaining images.
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 0 To 7
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -310,13 +269,13 @@ Partial Public Class Menu_General
                             ' characters for a 128-pixel image and 192 for any other width.
                             ' Chaine1 keeps the unpadded value and is padded again when sent.
                             If Hexa.Length = 2 Then
-                                SWTutu1.Write(Hexa)
+                                EcritureTableau1.Write(Hexa)
                             Else
-                                SWTutu1.Write("0" + Hexa)
+                                EcritureTableau1.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu1.WriteLine()
-                        SWTutu1.Close()
+                        EcritureTableau1.WriteLine()
+                        EcritureTableau1.Close()
                     Else
                         For Y = 0 To 7
                             For X = 0 To 95
@@ -336,22 +295,22 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine1(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu1.Write(Hexa)
+                                EcritureTableau1.Write(Hexa)
                             Else
-                                SWTutu1.Write("0" + Hexa)
+                                EcritureTableau1.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu1.WriteLine()
-                        SWTutu1.Close()
+                        EcritureTableau1.WriteLine()
+                        EcritureTableau1.Close()
                     End If
 
 
                     '2
                     ReDim ligne2(128, 64)
                     ReDim Chaine2(128)
-                    SWTutu2 = New StreamWriter(CheminFichierbin2, True)
+                    EcritureTableau2 = New StreamWriter(CheminFichierbin2, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 8 To 15
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -369,15 +328,15 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine2(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu2.Write(Hexa)
+                                EcritureTableau2.Write(Hexa)
                             Else
-                                SWTutu2.Write("0" + Hexa)
+                                EcritureTableau2.Write("0" + Hexa)
                             End If
 
                         Next X
 
-                        SWTutu2.WriteLine()
-                        SWTutu2.Close()
+                        EcritureTableau2.WriteLine()
+                        EcritureTableau2.Close()
                     Else
                         For Y = 8 To 15
                             For X = 0 To 95
@@ -396,23 +355,23 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine2(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu2.Write(Hexa)
+                                EcritureTableau2.Write(Hexa)
                             Else
-                                SWTutu2.Write("0" + Hexa)
+                                EcritureTableau2.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu2.WriteLine()
-                        SWTutu2.Close()
+                        EcritureTableau2.WriteLine()
+                        EcritureTableau2.Close()
                     End If
 
 
                     '3
                     ReDim ligne3(128, 64)
                     ReDim Chaine3(128)
-                    SWTutu3 = New StreamWriter(CheminFichierbin3, True)
+                    EcritureTableau3 = New StreamWriter(CheminFichierbin3, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 16 To 23
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -430,13 +389,13 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine3(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu3.Write(Hexa)
+                                EcritureTableau3.Write(Hexa)
                             Else
-                                SWTutu3.Write("0" + Hexa)
+                                EcritureTableau3.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu3.WriteLine()
-                        SWTutu3.Close()
+                        EcritureTableau3.WriteLine()
+                        EcritureTableau3.Close()
                     Else
                         For Y = 16 To 23
                             For X = 0 To 95
@@ -455,22 +414,22 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine3(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu3.Write(Hexa)
+                                EcritureTableau3.Write(Hexa)
                             Else
-                                SWTutu3.Write("0" + Hexa)
+                                EcritureTableau3.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu3.WriteLine()
-                        SWTutu3.Close()
+                        EcritureTableau3.WriteLine()
+                        EcritureTableau3.Close()
                     End If
 
 
                     '4
                     ReDim ligne4(128, 64)
                     ReDim Chaine4(128)
-                    SWTutu4 = New StreamWriter(CheminFichierbin4, True)
+                    EcritureTableau4 = New StreamWriter(CheminFichierbin4, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 24 To 31
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -488,13 +447,13 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine4(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu4.Write(Hexa)
+                                EcritureTableau4.Write(Hexa)
                             Else
-                                SWTutu4.Write("0" + Hexa)
+                                EcritureTableau4.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu4.WriteLine()
-                        SWTutu4.Close()
+                        EcritureTableau4.WriteLine()
+                        EcritureTableau4.Close()
                     Else
                         For Y = 24 To 31
                             For X = 0 To 95
@@ -513,22 +472,22 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine4(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu4.Write(Hexa)
+                                EcritureTableau4.Write(Hexa)
                             Else
-                                SWTutu4.Write("0" + Hexa)
+                                EcritureTableau4.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu4.WriteLine()
-                        SWTutu4.Close()
+                        EcritureTableau4.WriteLine()
+                        EcritureTableau4.Close()
                     End If
 
 
                     '5
                     ReDim ligne5(128, 64)
                     ReDim Chaine5(128)
-                    SWTutu5 = New StreamWriter(CheminFichierbin5, True)
+                    EcritureTableau5 = New StreamWriter(CheminFichierbin5, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 32 To 39
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -546,14 +505,14 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine5(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu5.Write(Hexa)
+                                EcritureTableau5.Write(Hexa)
                             Else
-                                SWTutu5.Write("0" + Hexa)
+                                EcritureTableau5.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu5.WriteLine()
-                        SWTutu5.Close()
+                        EcritureTableau5.WriteLine()
+                        EcritureTableau5.Close()
                     Else
                         For Y = 32 To 39
                             For X = 0 To 95
@@ -572,23 +531,23 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine5(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu5.Write(Hexa)
+                                EcritureTableau5.Write(Hexa)
                             Else
-                                SWTutu5.Write("0" + Hexa)
+                                EcritureTableau5.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu5.WriteLine()
-                        SWTutu5.Close()
+                        EcritureTableau5.WriteLine()
+                        EcritureTableau5.Close()
                     End If
 
 
                     '6
                     ReDim ligne6(128, 64)
                     ReDim Chaine6(128)
-                    SWTutu6 = New StreamWriter(CheminFichierbin6, True)
+                    EcritureTableau6 = New StreamWriter(CheminFichierbin6, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 40 To 47
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -606,14 +565,14 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine6(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu6.Write(Hexa)
+                                EcritureTableau6.Write(Hexa)
                             Else
-                                SWTutu6.Write("0" + Hexa)
+                                EcritureTableau6.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu6.WriteLine()
-                        SWTutu6.Close()
+                        EcritureTableau6.WriteLine()
+                        EcritureTableau6.Close()
                     Else
                         For Y = 40 To 47
                             For X = 0 To 95
@@ -632,23 +591,23 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine6(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu6.Write(Hexa)
+                                EcritureTableau6.Write(Hexa)
                             Else
-                                SWTutu6.Write("0" + Hexa)
+                                EcritureTableau6.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu6.WriteLine()
-                        SWTutu6.Close()
+                        EcritureTableau6.WriteLine()
+                        EcritureTableau6.Close()
                     End If
 
 
                     '7
                     ReDim ligne7(128, 64)
                     ReDim Chaine7(128)
-                    SWTutu7 = New StreamWriter(CheminFichierbin7, True)
+                    EcritureTableau7 = New StreamWriter(CheminFichierbin7, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 48 To 55
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -666,14 +625,14 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine7(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu7.Write(Hexa)
+                                EcritureTableau7.Write(Hexa)
                             Else
-                                SWTutu7.Write("0" + Hexa)
+                                EcritureTableau7.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu7.WriteLine()
-                        SWTutu7.Close()
+                        EcritureTableau7.WriteLine()
+                        EcritureTableau7.Close()
                     Else
                         For Y = 48 To 55
                             For X = 0 To 95
@@ -692,23 +651,23 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine7(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu7.Write(Hexa)
+                                EcritureTableau7.Write(Hexa)
                             Else
-                                SWTutu7.Write("0" + Hexa)
+                                EcritureTableau7.Write("0" + Hexa)
                             End If
                         Next X
 
-                        SWTutu7.WriteLine()
-                        SWTutu7.Close()
+                        EcritureTableau7.WriteLine()
+                        EcritureTableau7.Close()
                     End If
 
 
                     '8
                     ReDim ligne8(128, 64)
                     ReDim Chaine8(128)
-                    SWTutu8 = New StreamWriter(CheminFichierbin8, True)
+                    EcritureTableau8 = New StreamWriter(CheminFichierbin8, True)
                     Image = DirectCast(PictureBox1.Image, Bitmap)
-                    If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                    If PictureBox1.Image.Width = 128 Then
                         For Y = 56 To 63
                             For X = 0 To 127
                                 CouleurPixel = Image.GetPixel(X, Y)
@@ -726,13 +685,13 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine8(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu8.Write(Hexa)
+                                EcritureTableau8.Write(Hexa)
                             Else
-                                SWTutu8.Write("0" + Hexa)
+                                EcritureTableau8.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu8.WriteLine()
-                        SWTutu8.Close()
+                        EcritureTableau8.WriteLine()
+                        EcritureTableau8.Close()
                     Else
                         For Y = 56 To 63
                             For X = 0 To 95
@@ -751,13 +710,13 @@ Partial Public Class Menu_General
                             Hexa = Hex(Poids)
                             Chaine8(X) = Hexa
                             If Hexa.Length = 2 Then
-                                SWTutu8.Write(Hexa)
+                                EcritureTableau8.Write(Hexa)
                             Else
-                                SWTutu8.Write("0" + Hexa)
+                                EcritureTableau8.Write("0" + Hexa)
                             End If
                         Next X
-                        SWTutu8.WriteLine()
-                        SWTutu8.Close()
+                        EcritureTableau8.WriteLine()
+                        EcritureTableau8.Close()
                     End If
 
 
@@ -773,7 +732,7 @@ Partial Public Class Menu_General
                         PortSelectionné = 4
                     End If
                     Try
-                        MSComm2.CommPort = CShort(PortSelectionné)
+                        MSComm2.CommPort = PortSelectionné
                         MSComm2.Settings = "38400,N,8,1"
                         MSComm2.RThreshold = 1
                     Catch Exception
@@ -803,7 +762,7 @@ Partial Public Class Menu_General
                             ' Reading until InBufferCount is 0 empties the receive buffer before
                             ' the port is closed.
                             Do While Not MSComm2.InBufferCount = 0
-                                EnvoiFrance = EnvoiFrance + MSComm2.Input
+                                Purge = Purge + MSComm2.Input
                             Loop
                             MSComm2.PortOpen = False
                             Attente(100)
@@ -831,7 +790,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -847,7 +806,7 @@ Partial Public Class Menu_General
 
                                 ' The column count sent follows the same width test as the
                                 ' conversion, so the page carries 128 or 96 pairs.
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         ' Chaine1 holds the unpadded Hex text, so a single digit
                                         ' is padded here. The bytes sent match the line written to
@@ -873,7 +832,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -894,7 +853,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -908,7 +867,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "2" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine2(K).Length = 2 Then
                                             MSComm2.Output = Chaine2(K)
@@ -930,7 +889,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -948,7 +907,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -962,7 +921,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "3" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine3(K).Length = 2 Then
                                             MSComm2.Output = Chaine3(K)
@@ -984,7 +943,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1002,7 +961,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1016,7 +975,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "4" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine4(K).Length = 2 Then
                                             MSComm2.Output = Chaine4(K)
@@ -1038,7 +997,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1056,7 +1015,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1070,7 +1029,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "5" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine5(K).Length = 2 Then
                                             MSComm2.Output = Chaine5(K)
@@ -1092,7 +1051,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1110,7 +1069,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1123,7 +1082,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "6" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine6(K).Length = 2 Then
                                             MSComm2.Output = Chaine6(K)
@@ -1145,7 +1104,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1163,7 +1122,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1176,7 +1135,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "7" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine7(K).Length = 2 Then
                                             MSComm2.Output = Chaine7(K)
@@ -1198,7 +1157,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1216,7 +1175,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1229,7 +1188,7 @@ Partial Public Class Menu_General
                                     MSComm2.Output = "trame__" + CStr(I) + "w" + "8" + "0"
                                 End If
 
-                                If DirectCast(PictureBox1.Image, Image).Width = 128 Then
+                                If PictureBox1.Image.Width = 128 Then
                                     For K = 0 To 127
                                         If Chaine8(K).Length = 2 Then
                                             MSComm2.Output = Chaine8(K)
@@ -1251,7 +1210,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1270,7 +1229,7 @@ Partial Public Class Menu_General
                             If TimeOutVariable > 100 Then
                                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1299,13 +1258,13 @@ Partial Public Class Menu_General
                                 ' starts.
                                 If Reception = "disconn" + vbCr Then
                                     Do Until MSComm2.InBufferCount = 0
-                                        ENVOI_LCD = ENVOI_LCD + MSComm2.Input
+                                        Purge = Purge + MSComm2.Input
                                     Loop
                                     MSComm2.PortOpen = False
                                     Attente(100)
                                 Else
                                     Do While Not MSComm2.InBufferCount = 0
-                                        RechercheImage = RechercheImage + MSComm2.Input
+                                        Purge = Purge + MSComm2.Input
                                     Loop
                                     MSComm2.PortOpen = False
                                     Attente(100)
@@ -1314,7 +1273,7 @@ Partial Public Class Menu_General
                             Else
                                 MsgBox("problème de communication")
                                 Do While Not MSComm2.InBufferCount = 0
-                                    EnvoiFrance2 = EnvoiFrance2 + MSComm2.Input
+                                    Purge = Purge + MSComm2.Input
                                 Loop
                                 MSComm2.PortOpen = False
                                 Attente(100)
@@ -1323,7 +1282,7 @@ Partial Public Class Menu_General
                             ' The display did not echo "connect". The port is closed and the loop
                             ' carries on with the next image instead of stopping.
                             Do While Not MSComm2.InBufferCount = 0
-                                RechercheImage2 = RechercheImage2 + MSComm2.Input
+                                Purge = Purge + MSComm2.Input
                             Loop
                             MSComm2.PortOpen = False
                             Attente(100)
@@ -1331,7 +1290,7 @@ Partial Public Class Menu_General
                         End If
                     Catch ex As Exception
                         Do While Not MSComm2.InBufferCount = 0
-                            EnvoiFrance = EnvoiFrance + MSComm2.Input
+                            Purge = Purge + MSComm2.Input
                         Loop
                         MsgBox("Veuillez vérifier que le port sélectionné est disponible")
                     End Try
@@ -1341,13 +1300,13 @@ Partial Public Class Menu_General
             ' "Traitement terminé" does not mean every image reached the display.
             Attente(800)
             Do While Not MSComm2.InBufferCount = 0
-                Hexa = Hexa + MSComm2.Input
+                Purge = Purge + MSComm2.Input
             Loop
             Attente(100)
             MsgBox("Traitement terminé")
         Catch ex As Exception
             Do While Not MSComm2.InBufferCount = 0
-                RechercheImage = RechercheImage + MSComm2.Input
+                Purge = Purge + MSComm2.Input
             Loop
             MsgBox("Veuillez vérifier que le port sélectionné est disponible")
         End Try
