@@ -47,7 +47,7 @@ Partial Public Class Menu_General
         editemptycircle1.Visible = False
         editfullcircle1.Visible = False
 
-        Dim Cheminimage, Cheminimage2, Cheminimagevierge, Cheminrépertoireplus As String
+        Dim Cheminimage, Cheminimage2, Cheminimagevierge As String
         ' With CheckBox1 set, file names get the Texte prefix. Example: image 7 gives Texte7.bmp
         ' and Texte7+.bmp; without the box it gives 7.bmp and 7+.bmp.
         If CheckBox1.Checked = False Then
@@ -59,7 +59,6 @@ Partial Public Class Menu_General
         End If
         ' 0.bmp is shown in both boxes when either numbered image is absent.
         Cheminimagevierge = chemindossier.Text & "\0.bmp"
-        Cheminrépertoireplus = System.IO.Directory.GetCurrentDirectory
 
         ' Pads the label to two digits: value 7 shows "Image 07", and 12 shows "Image 12".
         If ascenseur.Value < 10 Then
@@ -85,14 +84,14 @@ Partial Public Class Menu_General
 
 
             Dim currentBitmap As Bitmap
-            Dim fConfigClavier As String
-            Dim fConfigClavier2 As String
-            Dim fConfigClavier3 As String
-            Dim fConfigClavier4 As String
-            Dim fConfigClavier5 As String
-            Dim fConfigClavier6 As String
-            Dim fConfigClavier7 As String
-            Dim fConfigClavier8 As String
+            Dim FichierTableau1 As String
+            Dim FichierTableau2 As String
+            Dim FichierTableau3 As String
+            Dim FichierTableau4 As String
+            Dim FichierTableau5 As String
+            Dim FichierTableau6 As String
+            Dim FichierTableau7 As String
+            Dim FichierTableau8 As String
 
             Dim myColor As Color
             Dim desti As String
@@ -139,27 +138,27 @@ Partial Public Class Menu_General
 
             ' All eight strip files sit in one fixed folder under C:\ and are named tableau1.bin
             ' to tableau8.bin.
-            fConfigClavier = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau1.bin"
-            fConfigClavier2 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau2.bin"
-            fConfigClavier3 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau3.bin"
-            fConfigClavier4 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau4.bin"
-            fConfigClavier5 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau5.bin"
-            fConfigClavier6 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau6.bin"
-            fConfigClavier7 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau7.bin"
-            fConfigClavier8 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau8.bin"
+            FichierTableau1 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau1.bin"
+            FichierTableau2 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau2.bin"
+            FichierTableau3 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau3.bin"
+            FichierTableau4 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau4.bin"
+            FichierTableau5 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau5.bin"
+            FichierTableau6 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau6.bin"
+            FichierTableau7 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau7.bin"
+            FichierTableau8 = "C:\" & finalrepertoire & "\MELBENOR\SolriRen\tableau8.bin"
             ' The writers below open in append mode, so each file is deleted first. Without the
             ' delete, every run would add another line and a file would no longer hold exactly one
             ' strip.
-            File.Delete(fConfigClavier)
-            File.Delete(fConfigClavier2)
-            File.Delete(fConfigClavier3)
-            File.Delete(fConfigClavier4)
-            File.Delete(fConfigClavier5)
-            File.Delete(fConfigClavier6)
-            File.Delete(fConfigClavier7)
-            File.Delete(fConfigClavier8)
+            File.Delete(FichierTableau1)
+            File.Delete(FichierTableau2)
+            File.Delete(FichierTableau3)
+            File.Delete(FichierTableau4)
+            File.Delete(FichierTableau5)
+            File.Delete(FichierTableau6)
+            File.Delete(FichierTableau7)
+            File.Delete(FichierTableau8)
             ' Strip 1 covers rows 0 to 7 and goes to tableau1.bin.
-            enregistrement1 = New StreamWriter(fConfigClavier, True)
+            enregistrement1 = New StreamWriter(FichierTableau1, True)
 
             ' Precondition: PictureBox1 holds a bitmap at least 96 pixels wide and 64 high,
             ' because GetPixel throws for coordinates outside the image. A width of 128 selects
@@ -242,7 +241,7 @@ Partial Public Class Menu_General
                 enregistrement1.Close()
             End If
 
-            enregistrement2 = New StreamWriter(fConfigClavier2, True)
+            enregistrement2 = New StreamWriter(FichierTableau2, True)
 
             currentBitmap = PictureBox1.Image()
 
@@ -318,7 +317,7 @@ Partial Public Class Menu_General
                 enregistrement2.Close()
             End If
 
-            enregistrement3 = New StreamWriter(fConfigClavier3, True)
+            enregistrement3 = New StreamWriter(FichierTableau3, True)
 
             currentBitmap = PictureBox1.Image()
 
@@ -393,7 +392,7 @@ Partial Public Class Menu_General
                 enregistrement3.Close()
             End If
 
-            enregistrement4 = New StreamWriter(fConfigClavier4, True)
+            enregistrement4 = New StreamWriter(FichierTableau4, True)
 
             currentBitmap = PictureBox1.Image()
 
@@ -468,7 +467,7 @@ Partial Public Class Menu_General
                 enregistrement4.Close()
             End If
 
-            enregistrement5 = New StreamWriter(fConfigClavier5, True)
+            enregistrement5 = New StreamWriter(FichierTableau5, True)
 
             currentBitmap = PictureBox1.Image()
 
@@ -543,7 +542,7 @@ Partial Public Class Menu_General
                 enregistrement5.Close()
             End If
 
-            enregistrement6 = New StreamWriter(fConfigClavier6, True)
+            enregistrement6 = New StreamWriter(FichierTableau6, True)
 
             currentBitmap = PictureBox1.Image()
 
@@ -621,7 +620,7 @@ Partial Public Class Menu_General
                 enregistrement6.Close()
             End If
 
-            enregistrement7 = New StreamWriter(fConfigClavier7, True)
+            enregistrement7 = New StreamWriter(FichierTableau7, True)
 
             currentBitmap = PictureBox1.Image()
 
@@ -699,7 +698,7 @@ Partial Public Class Menu_General
                 enregistrement7.Close()
             End If
 
-            enregistrement8 = New StreamWriter(fConfigClavier8, True)
+            enregistrement8 = New StreamWriter(FichierTableau8, True)
 
             currentBitmap = PictureBox1.Image()
 
