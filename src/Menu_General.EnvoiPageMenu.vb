@@ -38,7 +38,6 @@ Partial Public Class Menu_General
         editemptycircle1.Visible = False
         editfullcircle1.Visible = False
 
-        Dim texte As String
         Dim nomimage As String
         Dim nomimage2 As String
         Dim nomimage0 As String
@@ -55,7 +54,6 @@ Partial Public Class Menu_General
 
         nomimage0 = chemindossier.Text & "\0.bmp"
 
-        texte = Directory.GetCurrentDirectory
         ' The label pads the page number to two digits, the same way the frame headers below do.
         If ascenseur.Value < 10 Then
             Etage.Text = "Image 0" & ascenseur.Value
@@ -733,7 +731,7 @@ Partial Public Class Menu_General
                 MSComm2.Output = "connect"
                 'On vide la chaine avant l'envoi
                 Dim msg_in9 As String
-                Dim secondhead As Integer = 0
+                Dim secondes As Integer = 0
                 msg_in9 = ""
                 Dim startTime As Date = Now()
 
@@ -744,12 +742,12 @@ Partial Public Class Menu_General
                 ' fails.
                 Do
                     Application.DoEvents()
-                    secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                    secondes = DateDiff(DateInterval.Second, startTime, Now)
                     msg_in9 = msg_in9 + MSComm2.Input
-                Loop Until InStr(msg_in9, Chr(13)) Or (secondhead > 100)
+                Loop Until InStr(msg_in9, Chr(13)) Or (secondes > 100)
                 ' This first timeout leaves with Exit Try. The input drain and the "Traitement
                 ' terminé" message after the Try still run.
-                If secondhead > 100 Then
+                If secondes > 100 Then
 
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     ' Whatever is still waiting in the input buffer is read off before the port is
@@ -779,17 +777,17 @@ Partial Public Class Menu_General
 
                     Dim msg_in01 As String
                     msg_in01 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in01 = msg_in01 + MSComm2.Input
-                    Loop Until InStr(msg_in01, Chr(13)) Or secondhead > 100
+                    Loop Until InStr(msg_in01, Chr(13)) Or secondes > 100
                     ' This timeout, the later ones and each wrong echo close the port and leave the
                     ' Try, as the first timeout does.
-                    If secondhead > 100 Then
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in1 = msg_in1 + MSComm2.Input
@@ -865,15 +863,15 @@ Partial Public Class Menu_General
                     ' Each step resets the reply string, the counter and the start time, so every
                     ' reply gets its own window of about 100 seconds.
                     msg_in10 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in10 = msg_in10 + MSComm2.Input
-                    Loop Until InStr(msg_in10, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in10, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in3 = msg_in3 + MSComm2.Input
@@ -953,15 +951,15 @@ Partial Public Class Menu_General
 
                     Dim msg_in11 As String
                     msg_in11 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in11 = msg_in11 + MSComm2.Input
-                    Loop Until InStr(msg_in11, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in11, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in5 = msg_in5 + MSComm2.Input
@@ -1032,15 +1030,15 @@ Partial Public Class Menu_General
 
                     Dim msg_in12 As String
                     msg_in12 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in12 = msg_in12 + MSComm2.Input
-                    Loop Until InStr(msg_in12, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in12, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in7 = msg_in7 + MSComm2.Input
@@ -1111,15 +1109,15 @@ Partial Public Class Menu_General
 
                     Dim msg_in13 As String
                     msg_in13 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in13 = msg_in13 + MSComm2.Input
-                    Loop Until InStr(msg_in13, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in13, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in9 = msg_in9 + MSComm2.Input
@@ -1190,15 +1188,15 @@ Partial Public Class Menu_General
 
                     Dim msg_in14 As String
                     msg_in14 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in14 = msg_in14 + MSComm2.Input
-                    Loop Until InStr(msg_in14, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in14, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in11 = msg_in11 + MSComm2.Input
@@ -1269,15 +1267,15 @@ Partial Public Class Menu_General
 
                     Dim msg_in15 As String
                     msg_in15 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in15 = msg_in15 + MSComm2.Input
-                    Loop Until InStr(msg_in15, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in15, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in13 = msg_in13 + MSComm2.Input
@@ -1347,15 +1345,15 @@ Partial Public Class Menu_General
                     'Suite du traitement suivant le retour du LCD apres teste sur la l'envoi des données
                     Dim msg_in16 As String
                     msg_in16 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in16 = msg_in16 + MSComm2.Input
-                    Loop Until InStr(msg_in16, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in16, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in15 = msg_in15 + MSComm2.Input
@@ -1426,15 +1424,15 @@ Partial Public Class Menu_General
 
                     Dim msg_in17 As String
                     msg_in17 = ""
-                    secondhead = 0
+                    secondes = 0
                     startTime = Now()
 
                     Do
                         Application.DoEvents()
-                        secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                        secondes = DateDiff(DateInterval.Second, startTime, Now)
                         msg_in17 = msg_in17 + MSComm2.Input
-                    Loop Until InStr(msg_in17, Chr(13)) Or secondhead > 100
-                    If secondhead > 100 Then
+                    Loop Until InStr(msg_in17, Chr(13)) Or secondes > 100
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         Do While MSComm2.InBufferCount <> 0
                             msg_in16 = msg_in16 + MSComm2.Input
@@ -1459,15 +1457,15 @@ Partial Public Class Menu_General
 
                         Dim msg_in18 As String
                         msg_in18 = ""
-                        secondhead = 0
+                        secondes = 0
                         startTime = Now()
 
                         Do
                             Application.DoEvents()
-                            secondhead = DateDiff(DateInterval.Second, startTime, Now)
+                            secondes = DateDiff(DateInterval.Second, startTime, Now)
                             msg_in18 = msg_in18 + MSComm2.Input
-                        Loop Until InStr(msg_in18, Chr(13)) Or secondhead > 100
-                        If secondhead > 100 Then
+                        Loop Until InStr(msg_in18, Chr(13)) Or secondes > 100
+                        If secondes > 100 Then
                             MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                             Do While MSComm2.InBufferCount <> 0
                                 msg_in17 = msg_in17 + MSComm2.Input
