@@ -632,7 +632,7 @@ Partial Public Class Menu_General
                 ' One bitmap is created per page, sized to the LCD at 128 columns by 64 rows.
                 ' Pixels of a band that was not received are never set and keep the bitmap's
                 ' initial transparent value.
-                Dim cheminfichimage2 As New Bitmap(128, 64, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                Dim petite As New Bitmap(128, 64, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 '--------------------- PREMIERE PARTIE DECOMPO LOG -> BBIN 
                 If i = 1 Then
                     MsgBox("VEUILLEZ PATIENTER SVP")
@@ -640,349 +640,349 @@ Partial Public Class Menu_General
                 'LECTURE DU TABLEAU 1 aprés l'envoi d'une trame
                 If System.IO.File.Exists(tableaurecup1) Then
 
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
 
-                    var2 = -1
-                    ' Each of the 128 columns is one byte written as two hex characters. var1 = 1,
-                    ' 3, …, 255 picks the pair and var2 = 0 … 127 is the column, so var1 = 5 gives
+                    colonne = -1
+                    ' Each of the 128 columns is one byte written as two hex characters. position = 1,
+                    ' 3, …, 255 picks the pair and colonne = 0 … 127 is the column, so position = 5 gives
                     ' column 2. Bit k of the byte sets row k of the band, with bit 0 at the top.
                     ' The value 0x81 (129) blackens rows 0 and 7 and whitens rows 1 to 6.
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
                         ' The file is reopened for every column and only its first line is read.
                         ' This relies on the deletion at the top of the loop, which leaves one
                         ' line per file.
-                        sw6 = New System.IO.StreamReader(tableaurecup1, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                        lecteur = New System.IO.StreamReader(tableaurecup1, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
-                            sw6.Close()
+                            lecteur.Close()
                         Next
                     Next
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
                 End If
                 'EXIT 1
                 If System.IO.File.Exists(tableaurecup2) Then
 
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
 
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup2, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup2, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
                             ' Each band is offset by 8 rows: tableaurecup2 writes rows 8–15,
                             ' tableaurecup3 rows 16–23, and so on up to tableaurecup8 at rows
                             ' 56–63. A byte of 0x81 in this band blackens rows 8 and 15.
-                            u = varestog + 8
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                            ligne = bit + 8
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
-                            sw6.Close()
+                            lecteur.Close()
 
                         Next
                     Next
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
 
                 End If
                 'EXIT 2
                 If System.IO.File.Exists(tableaurecup3) Then
 
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
 
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup3, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup3, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog + 16
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit + 16
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
-                            sw6.Close()
+                            lecteur.Close()
 
                         Next
 
 
                     Next
 
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
 
                 End If
                 'EXIT 3
                 If System.IO.File.Exists(tableaurecup4) Then
 
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
 
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup4, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup4, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog + 24
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit + 24
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
-                            sw6.Close()
+                            lecteur.Close()
                         Next
                     Next
 
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
                 End If
                 'EXIT 4
                 If System.IO.File.Exists(tableaurecup5) Then
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup5, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup5, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog + 32
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit + 32
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
 
 
-                            sw6.Close()
+                            lecteur.Close()
                         Next
 
 
                     Next
 
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
 
                 End If
 
                 If System.IO.File.Exists(tableaurecup6) Then
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
 
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup6, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup6, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog + 40
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit + 40
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
 
-                            sw6.Close()
+                            lecteur.Close()
                         Next
 
                     Next
 
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
                 End If
                 'EXIT 6
                 If System.IO.File.Exists(tableaurecup7) Then
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup7, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup7, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog + 48
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit + 48
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
-                            sw6.Close()
+                            lecteur.Close()
                         Next
                     Next
 
-                    PictureBox1.Image = cheminfichimage2
+                    PictureBox1.Image = petite
                 End If
                 'EXIT 7
                 If System.IO.File.Exists(tableaurecup8) Then
-                    Dim chainestr11, lignetraite22 As String
-                    Dim varestog As Integer
+                    Dim hexa, octet As String
+                    Dim bit As Integer
                     Dim bit_set As Boolean
                     ' Ouvrir le fichier
-                    Dim sw6 As System.IO.StreamReader
-                    Dim var1 As Integer
-                    Dim var2 As Integer
-                    Dim u As Integer
-                    var2 = -1
-                    For var1 = 1 To 255 Step 2
-                        var2 = var2 + 1
-                        sw6 = New System.IO.StreamReader(tableaurecup8, True)
-                        chainestr11 = Mid(sw6.ReadLine(), var1, 2) ' lecture 1 ligne
-                        lignetraite22 = RVProc.HexStrToInt(chainestr11)
+                    Dim lecteur As System.IO.StreamReader
+                    Dim position As Integer
+                    Dim colonne As Integer
+                    Dim ligne As Integer
+                    colonne = -1
+                    For position = 1 To 255 Step 2
+                        colonne = colonne + 1
+                        lecteur = New System.IO.StreamReader(tableaurecup8, True)
+                        hexa = Mid(lecteur.ReadLine(), position, 2) ' lecture 1 ligne
+                        octet = RVProc.HexStrToInt(hexa)
                         Dim tabtrames11(8) As Integer
-                        Dim resulog As Integer
-                        For varestog = 0 To 7 Step 1
-                            u = varestog + 56
-                            resulog = CInt(2 ^ varestog)
-                            bit_set = (CType(lignetraite22, Long) And resulog) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
+                        Dim masque As Integer
+                        For bit = 0 To 7 Step 1
+                            ligne = bit + 56
+                            masque = CInt(2 ^ bit)
+                            bit_set = (CType(octet, Long) And masque) <> 0 ' instruction logique vérifiant la valeur binaire de la lettre analysée
                             If bit_set Then
-                                tabtrames11(varestog + 1) = 1
-                                cheminfichimage2.SetPixel(var2, u, Color.Black)
+                                tabtrames11(bit + 1) = 1
+                                petite.SetPixel(colonne, ligne, Color.Black)
                             Else
-                                tabtrames11(varestog + 1) = 0
-                                cheminfichimage2.SetPixel(var2, u, Color.White)
+                                tabtrames11(bit + 1) = 0
+                                petite.SetPixel(colonne, ligne, Color.White)
                             End If
-                            sw6.Close()
+                            lecteur.Close()
                         Next
                     Next
 
                 End If
 
-                Dim cheminfichimage3 As New Bitmap(384, 192)
-                Dim wa As Integer
-                Dim setis As Color
+                Dim grande As New Bitmap(384, 192)
+                Dim x As Integer
+                Dim couleur As Color
                 ' Each source pixel becomes a 3×3 block, so 128×64 becomes 384×192, and source
                 ' pixel (10, 5) fills x 30–32, y 15–17. Only pure white (R = G = B = 255) stays
                 ' white. Black pixels and the transparent pixels of bands that were not received
                 ' read as R = G = B = 0, so they all become black.
-                For wa = 0 To 127
-                    Dim az As Integer
-                    For az = 0 To 63
-                        setis = cheminfichimage2.GetPixel(wa, az)
-                        If setis.R = 255 And setis.G = 255 And setis.B = 255 Then
-                            cheminfichimage3.SetPixel(3 * wa, 3 * az, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa + 1, 3 * az, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa + 2, 3 * az, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa, 3 * az + 1, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa + 1, 3 * az + 1, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa + 2, 3 * az + 1, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa, 3 * az + 2, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa + 1, 3 * az + 2, Color.White)
-                            cheminfichimage3.SetPixel(3 * wa + 2, 3 * az + 2, Color.White)
+                For x = 0 To 127
+                    Dim y As Integer
+                    For y = 0 To 63
+                        couleur = petite.GetPixel(x, y)
+                        If couleur.R = 255 And couleur.G = 255 And couleur.B = 255 Then
+                            grande.SetPixel(3 * x, 3 * y, Color.White)
+                            grande.SetPixel(3 * x + 1, 3 * y, Color.White)
+                            grande.SetPixel(3 * x + 2, 3 * y, Color.White)
+                            grande.SetPixel(3 * x, 3 * y + 1, Color.White)
+                            grande.SetPixel(3 * x + 1, 3 * y + 1, Color.White)
+                            grande.SetPixel(3 * x + 2, 3 * y + 1, Color.White)
+                            grande.SetPixel(3 * x, 3 * y + 2, Color.White)
+                            grande.SetPixel(3 * x + 1, 3 * y + 2, Color.White)
+                            grande.SetPixel(3 * x + 2, 3 * y + 2, Color.White)
                         Else
-                            cheminfichimage3.SetPixel(3 * wa, 3 * az, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa + 1, 3 * az, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa + 2, 3 * az, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa, 3 * az + 1, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa + 1, 3 * az + 1, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa + 2, 3 * az + 1, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa, 3 * az + 2, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa + 1, 3 * az + 2, Color.Black)
-                            cheminfichimage3.SetPixel(3 * wa + 2, 3 * az + 2, Color.Black)
+                            grande.SetPixel(3 * x, 3 * y, Color.Black)
+                            grande.SetPixel(3 * x + 1, 3 * y, Color.Black)
+                            grande.SetPixel(3 * x + 2, 3 * y, Color.Black)
+                            grande.SetPixel(3 * x, 3 * y + 1, Color.Black)
+                            grande.SetPixel(3 * x + 1, 3 * y + 1, Color.Black)
+                            grande.SetPixel(3 * x + 2, 3 * y + 1, Color.Black)
+                            grande.SetPixel(3 * x, 3 * y + 2, Color.Black)
+                            grande.SetPixel(3 * x + 1, 3 * y + 2, Color.Black)
+                            grande.SetPixel(3 * x + 2, 3 * y + 2, Color.Black)
                         End If
                     Next
                 Next
                 ImagePrincipale.Image = Nothing
-                ImagePrincipale.Image = cheminfichimage3
+                ImagePrincipale.Image = grande
                 ' The page image in PictureBox1 goes to cheminfich and the 384×192 copy goes to
                 ' cheminfichimage, both inside the new folder.
                 PictureBox1.Image.Save(cheminfich)
