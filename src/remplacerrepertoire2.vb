@@ -328,12 +328,12 @@ Public Class remplacerrepertoire2
                 Dim datato As Object
                 ' lecture de la chaine reading   
                 reading = ""
-                Dim debutttdr As Object
-                Dim timewaitttdr As Object
-                timewaitttdr = 0
+                Dim debut As Object
+                Dim secondes As Object
+                secondes = 0
 
 
-                debutttdr = Now
+                debut = Now
 
                 Do
 
@@ -346,13 +346,13 @@ Public Class remplacerrepertoire2
                     ' 100 seconds have passed. DateDiff counts second boundaries crossed, so the
                     ' real limit is about 100 to 101 s. DoEvents keeps the window responding
                     ' during the wait.
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     reading = reading + menugeneralvar.MSComm2.Input
 
 
-                Loop Until VB.InStr(reading, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(reading, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     ' A timeout here leaves the outer screen loop, not only the wait. Every
@@ -380,9 +380,9 @@ Public Class remplacerrepertoire2
                     Dim reading2 As Object
                     ' lecture de la chaine reading   
                     reading2 = ""
-                    timewaitttdr = 0
+                    secondes = 0
 
-                    debutttdr = Now
+                    debut = Now
 
 
                     Do
@@ -390,13 +390,13 @@ Public Class remplacerrepertoire2
                         'Pour les entrées : permet à Windows de gérer les
                         'évènements : saisie clavier par exemple
                         Application.DoEvents()
-                        timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                        secondes = DateDiff(DateInterval.Second, debut, Now())
 
                         reading2 = reading2 + menugeneralvar.MSComm2.Input
 
-                    Loop Until VB.InStr(reading2, Chr(13)) Or (timewaitttdr > 100)
+                    Loop Until VB.InStr(reading2, Chr(13)) Or (secondes > 100)
 
-                    If timewaitttdr > 100 Then
+                    If secondes > 100 Then
                         MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                         menugeneralvar.MSComm2.PortOpen = False
                         Exit Do
@@ -417,9 +417,9 @@ Public Class remplacerrepertoire2
 
                         ' lecture de la chaine datatoread   
                         datatoread = ""
-                        timewaitttdr = 0
+                        secondes = 0
 
-                        debutttdr = Now
+                        debut = Now
 
                         Do
 
@@ -427,12 +427,12 @@ Public Class remplacerrepertoire2
                             'évènements : saisie clavier par exemple
                             Application.DoEvents()
 
-                            timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                            secondes = DateDiff(DateInterval.Second, debut, Now())
                             datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                        Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                        Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                        If timewaitttdr > 100 Then
+                        If secondes > 100 Then
                             MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                             menugeneralvar.MSComm2.PortOpen = False
                             Exit Do
@@ -471,9 +471,9 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
+                secondes = 0
 
-                debutttdr = Now
+                debut = Now
 
 
                 Do
@@ -482,12 +482,12 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -516,9 +516,9 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
+                secondes = 0
 
-                debutttdr = Now
+                debut = Now
 
 
                 Do
@@ -527,11 +527,11 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -559,8 +559,8 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
-                debutttdr = Now
+                secondes = 0
+                debut = Now
 
                 Do
 
@@ -569,12 +569,12 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -602,8 +602,8 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
-                debutttdr = Now
+                secondes = 0
+                debut = Now
 
 
                 Do
@@ -612,12 +612,12 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -645,8 +645,8 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
-                debutttdr = Now
+                secondes = 0
+                debut = Now
 
 
                 Do
@@ -656,12 +656,12 @@ Public Class remplacerrepertoire2
                     Application.DoEvents()
 
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -688,8 +688,8 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
-                debutttdr = Now
+                secondes = 0
+                debut = Now
 
 
                 Do
@@ -698,12 +698,12 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -729,9 +729,9 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine datatoread   
                 datatoread = ""
-                timewaitttdr = 0
+                secondes = 0
 
-                debutttdr = Now
+                debut = Now
 
                 Do
 
@@ -740,12 +740,12 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     datatoread = datatoread + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(datatoread, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(datatoread, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
@@ -768,9 +768,9 @@ Public Class remplacerrepertoire2
 
                 ' lecture de la chaine reading   
                 reading = ""
-                timewaitttdr = 0
+                secondes = 0
 
-                debutttdr = Now
+                debut = Now
 
                 Do
 
@@ -778,12 +778,12 @@ Public Class remplacerrepertoire2
                     'évènements : saisie clavier par exemple
                     Application.DoEvents()
 
-                    timewaitttdr = DateDiff(DateInterval.Second, debutttdr, Now())
+                    secondes = DateDiff(DateInterval.Second, debut, Now())
                     reading = reading + menugeneralvar.MSComm2.Input
 
-                Loop Until VB.InStr(reading, Chr(13)) Or (timewaitttdr > 100)
+                Loop Until VB.InStr(reading, Chr(13)) Or (secondes > 100)
 
-                If timewaitttdr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     menugeneralvar.MSComm2.PortOpen = False
                     Exit Do
