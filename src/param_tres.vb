@@ -33,23 +33,23 @@ Public Class paramètres
         Dim tramedelai, tramedelai40, trametrame40, temptrametrame40 As String
         Dim envoitrameSET, recuperedata As String
         Dim arrivedata, reponsetrameSET As Object
-        Dim tempo51 As String
-        Dim RepRegistry, RepSystem, OSVersion, far As String
+        Dim trame51 As String
+        Dim RepRegistry, RepSystem, OSVersion, RepProgrammes As String
         Dim namepath, eff As String
-        Dim tempoErr As Object
-        Dim tps As Object
+        Dim secondes As Object
+        Dim debut As Object
 
 
         'détermination du répertoire de lecture du fichier ini
         RepRegistry = "Program Files"
         RepSystem = "Program Files"
         OSVersion = System.Environment.OSVersion.ToString
-        ' Both folder names are "Program Files", so far has the same value whatever the OS version
-        ' string is.
+        ' Both folder names are "Program Files", so RepProgrammes has the same value whatever the OS
+        ' version string is.
         If Mid(OSVersion, 1, 24) = "Microsoft Windows NT 5.1" Then
-            far = RepRegistry
+            RepProgrammes = RepRegistry
         Else
-            far = RepSystem
+            RepProgrammes = RepSystem
         End If
 
         ' Load, OK and Cancel all take the data folder from Label1.Text, and this form never
@@ -57,12 +57,11 @@ Public Class paramètres
         namepath = Label1.Text 'ou "C:\Program Files\MELBENOR\SolriRen\" mais problème rencontré avec operating system / locale , d'où la label invisible
 
         'récupération des infos sur les images (bmp ou texte)
-        If namepath <> "C:\" + far + "\MELBENOR\SolriRen\" Then
+        If namepath <> "C:\" + RepProgrammes + "\MELBENOR\SolriRen\" Then
             ' The section name is "Image" plus the current position. Str puts a leading space
             ' before positive numbers, which is why Trim is applied; position 3 reads section
             ' "[Image3]". A missing key yields "T" and is treated as text.
             Call Get_Private_Profile_String("Image" & Microsoft.VisualBasic.Trim(Str(Menu_General.ascenseur.Value)), "ImageType", "T", eff, namepath + "\SolriRen.ini")
-            far = Microsoft.VisualBasic.Mid(eff, 1, 1) + "-" + Str(Microsoft.VisualBasic.Len(eff))
 
             If Microsoft.VisualBasic.Trim(eff) = "B" Then 'cas ou c'est une image (bmp)
                 'CHOIX DES BOUTONS
@@ -250,9 +249,9 @@ Public Class paramètres
         End If
 
         If T51CHECK.Checked Then
-            tempo51 = Microsoft.VisualBasic.Hex(1)
+            trame51 = Microsoft.VisualBasic.Hex(1)
         Else
-            tempo51 = Microsoft.VisualBasic.Hex(0)
+            trame51 = Microsoft.VisualBasic.Hex(0)
         End If
 
         ' The delay is padded to four hex digits because it can exceed 255. For example, 5 gives
@@ -318,8 +317,8 @@ Public Class paramètres
             ' reply ending in CR falls through to the disconnection message.
             Menu_General.MSComm2.Output = "connect"
             arrivedata = ""
-            tempoErr = 0
-            tps = Now
+            secondes = 0
+            debut = Now
 
             'attente de retour connect ok
             Do
@@ -328,13 +327,13 @@ Public Class paramètres
                 System.Windows.Forms.Application.DoEvents()
                 ' DateDiff counts whole-second boundaries crossed, so the wait ends after a little
                 ' over 100 seconds without a CR.
-                tempoErr = DateDiff(DateInterval.Second, tps, Now)
+                secondes = DateDiff(DateInterval.Second, debut, Now)
                 ' Each read of Input takes what has arrived and empties the receive buffer, so the
                 ' reply is built up piece by piece.
                 arrivedata = arrivedata + Menu_General.MSComm2.Input
-            Loop Until InStr(arrivedata, vbCr) Or tempoErr > 100
+            Loop Until InStr(arrivedata, vbCr) Or secondes > 100
 
-            If tempoErr > 100 Then
+            If secondes > 100 Then
                 MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                 ' Whatever is still in the input buffer is read and dropped, so it cannot be
                 ' mistaken for a reply on the next exchange.
@@ -350,7 +349,7 @@ Public Class paramètres
             If arrivedata = "connect" & vbCr Then
 
                 'envoi de la trame de set parameters
-                envoitrameSET = "control00w00" & tramecontraste & tramebacklight & tramescroll & tramereverse & tempo51 & tramedelai & tramedelai40 & trametrame40 & temptrametrame40
+                envoitrameSET = "control00w00" & tramecontraste & tramebacklight & tramescroll & tramereverse & trame51 & tramedelai & tramedelai40 & trametrame40 & temptrametrame40
                 Attente(100)
                 ' The frame is "control00w00" followed by fixed-width hex fields: contrast (2),
                 ' backlight (2), scroll time (2), reverse (1), frame 51 (1), delay (4), period
@@ -362,16 +361,16 @@ Public Class paramètres
                 'recuperation du acquit de la trame de SET
                 Menu_General.MSComm2.Output = vbCrLf
                 reponsetrameSET = ""
-                tempoErr = 0
-                tps = Now
+                secondes = 0
+                debut = Now
                 'attente retour acquit du setparameters
                 Do
                     System.Windows.Forms.Application.DoEvents()
-                    tempoErr = DateDiff(DateInterval.Second, tps, Now)
+                    secondes = DateDiff(DateInterval.Second, debut, Now)
                     reponsetrameSET = reponsetrameSET + Menu_General.MSComm2.Input
-                Loop Until InStr(reponsetrameSET, vbCr) Or tempoErr > 100
+                Loop Until InStr(reponsetrameSET, vbCr) Or secondes > 100
 
-                If tempoErr > 100 Then
+                If secondes > 100 Then
                     MsgBox("problème de timeout : vérifiez que l'afficheur LCD est bien branché")
                     While Menu_General.MSComm2.InBufferCount <> 0
                         recuperedata = recuperedata + Menu_General.MSComm2.Input
@@ -492,7 +491,7 @@ Public Class paramètres
     ''' </summary>
     Private Sub CANCELPORT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CANCELPORT.Click
         Dim imagefond, imagefond_otherfile, cheminfond, namepath As String
-        Dim RepRegistry, RepSystem, OSVersion, far As String
+        Dim RepRegistry, RepSystem, OSVersion, RepProgrammes As String
         Dim eff As String
 
         'détermination du répertoire de lecture du fichier ini
@@ -501,17 +500,16 @@ Public Class paramètres
         OSVersion = System.Environment.OSVersion.ToString
 
         If Mid(OSVersion, 1, 24) = "Microsoft Windows NT 5.1" Then
-            far = RepRegistry
+            RepProgrammes = RepRegistry
         Else
-            far = RepSystem
+            RepProgrammes = RepSystem
         End If
         namepath = Label1.Text 'ou "C:\Program Files\MELBENOR\SolriRen\" mais problème rencontré avec operating system / locale , d'où la label invisible
 
         'récupération des infos sur les images (bmp ou texte)
-        If namepath <> "C:\" + far + "\MELBENOR\SolriRen\" Then
+        If namepath <> "C:\" + RepProgrammes + "\MELBENOR\SolriRen\" Then
             Call Get_Private_Profile_String("Image" & Microsoft.VisualBasic.Trim(Str(Menu_General.ascenseur.Value)), "ImageType", "T", eff, namepath + "\SolriRen.ini")
 
-            far = Microsoft.VisualBasic.Mid(eff, 1, 1) + "-" + Str(Microsoft.VisualBasic.Len(eff))
 
             If Microsoft.VisualBasic.Trim(eff) = "B" Then 'cas ou c'est une image (bmp)
                 'CHOIX DES BOUTONS
@@ -617,7 +615,7 @@ Public Class paramètres
     ''' Fills the fields from SolriRen.ini, using the designer defaults when a key is missing.
     ''' </summary>
     Private Sub paramètres_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim dropping, dropping2, dropping3, dropping4 As String
+        Dim altnumet, alttrame40, reverse, trame51 As String
 
         ' portrecup is set only by OK in this form, so on first load no COM button is checked.
         If portrecup.Text = "COM1" Then
@@ -637,17 +635,17 @@ Public Class paramètres
 
         Call Get_Private_Profile_String("communication", "tpsscroll", "30", tpsscroll.Text, Label1.Text + "\SolriRen.ini")
 
-        Call Get_Private_Profile_String("communication", "reverse", "false", dropping3, Label1.Text + "\SolriRen.ini")
+        Call Get_Private_Profile_String("communication", "reverse", "false", reverse, Label1.Text + "\SolriRen.ini")
         ' Only the exact text "false" clears the box; any other stored value, including "False",
         ' checks it.
-        If dropping3 = "false" Then
+        If reverse = "false" Then
             checkreverse.Checked = False
         Else
             checkreverse.Checked = True
         End If
 
-        Call Get_Private_Profile_String("communication", "trame51", "false", dropping4, Label1.Text + "\SolriRen.ini")
-        If dropping4 = "false" Then
+        Call Get_Private_Profile_String("communication", "trame51", "false", trame51, Label1.Text + "\SolriRen.ini")
+        If trame51 = "false" Then
             T51CHECK.Checked = False
         Else
             T51CHECK.Checked = True
@@ -655,15 +653,15 @@ Public Class paramètres
 
         Call Get_Private_Profile_String("communication", "delai", "5", delaisec.Text, Label1.Text + "\SolriRen.ini")
         Call Get_Private_Profile_String("communication", "periode", "5", periodesec.Text, Label1.Text + "\SolriRen.ini")
-        Call Get_Private_Profile_String("communication", "altnumet", "false", dropping, Label1.Text + "\SolriRen.ini")
-        If dropping = "false" Then
+        Call Get_Private_Profile_String("communication", "altnumet", "false", altnumet, Label1.Text + "\SolriRen.ini")
+        If altnumet = "false" Then
             NUMETCHECK.Checked = False
         Else
             NUMETCHECK.Checked = True
         End If
 
-        Call Get_Private_Profile_String("communication", "alttrame40", "false", dropping2, Label1.Text + "\SolriRen.ini")
-        If dropping2 = "false" Then
+        Call Get_Private_Profile_String("communication", "alttrame40", "false", alttrame40, Label1.Text + "\SolriRen.ini")
+        If alttrame40 = "false" Then
             T40CHECK.Checked = False
         Else
             T40CHECK.Checked = True
