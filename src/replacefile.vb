@@ -14,39 +14,32 @@ Partial Public Class replacefile
     End Sub
 
     Private Sub remplacerfichier_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles remplacerfichier.Click
-        Dim fichiersourceASC, tt, fichierdestination, fichierdestination2, fichiersourceASCnom3 As String
-        Dim affaire1 As Menu_General
-        Dim cheminconfig As String
-        Dim cheminconfig2 As String
-        Dim configtemp As String
+        Dim fichiersourceASC, fichierdestination, fichierdestination2, fichiersourceASCnom3 As String
+        Dim menutravail As Menu_General
         Dim taillevoulue As System.Drawing.Size
         Dim Fichier_Dialog As OpenFileDialog
         Dim Programfiles, Programfiles2, typeos, cheminprogramme As String
         Programfiles = "Program Files"
         Programfiles2 = "Program Files"
         typeos = System.Environment.OSVersion.ToString
+        ' Both OS branches give "Program Files", so the root is C:\Program
+        ' Files\MELBENOR\SolriRen\ on every system.
         If Mid(typeos, 1, 24) = "Microsoft Windows NT 5.1" Then
             cheminprogramme = Programfiles
         Else
             cheminprogramme = Programfiles2
         End If
         Fichier_Dialog = New OpenFileDialog()
-        affaire1 = New Menu_General
-        configtemp = affaire1.chemindossier.Text
-        ' Both OS branches give "Program Files", so the root is C:\Program
-        ' Files\MELBENOR\SolriRen\ on every system.
-        cheminconfig = "C:\" & cheminprogramme & "\MELBENOR\SolriRen\"
-        cheminconfig2 = "C:\" & cheminprogramme & "\MELBENOR\SolriRen\" & "New\"
+        menutravail = New Menu_General
         ' With an empty path the warning is shown but the handler goes on. fichiersourceASC stays
         ' Nothing, File.Exists returns False for it, and the "Pas d'image à importer" message
         ' follows.
         If ComboBox1.Text <> "" Then
-            fichiersourceASC = CType(ComboBox1.Text, String)
+            fichiersourceASC = ComboBox1.Text
         Else
             MsgBox("Veuillez saisir un chemin valide SVP")
         End If
         fichiersourceASCnom3 = fichiersourceASC
-        tt = nomconfig.Text
         'Suppression de l'image 64 à la destination 
         fichierdestination = nomconfig.Text & "\" & asc.Text & ".bmp"
         ' Each image has two files in folder nomconfig. With asc "3", the small one is "3.bmp" and
@@ -56,7 +49,7 @@ Partial Public Class replacefile
             ' A bitmap loaded with FromFile keeps its file locked until it is released. Dropping
             ' the image and forcing a collection lets Kill delete the old file and lets Save write
             ' the new one.
-            affaire1.ImagePrincipale.Image = Nothing
+            menutravail.ImagePrincipale.Image = Nothing
             System.GC.Collect()
             If System.IO.File.Exists(fichierdestination2) Then
                 Attente(800)
@@ -68,13 +61,13 @@ Partial Public Class replacefile
             taillevoulue.Height = 192
             taillevoulue.Width = 384
             ' The large file is 384 by 192 pixels and is written before the small one.
-            affaire1.ImagePrincipale.Image = Menu_General.RedimImage(System.Drawing.Bitmap.FromFile(fichiersourceASCnom3), taillevoulue)
-            affaire1.ImagePrincipale.Image.Save(fichierdestination2, System.Drawing.Imaging.ImageFormat.Bmp)
+            menutravail.ImagePrincipale.Image = Menu_General.RedimImage(System.Drawing.Bitmap.FromFile(fichiersourceASCnom3), taillevoulue)
+            menutravail.ImagePrincipale.Image.Save(fichierdestination2, System.Drawing.Imaging.ImageFormat.Bmp)
             System.GC.Collect()
             Attente(100)
 
             ' Same release as above, for the small image, before its file is deleted.
-            affaire1.PictureBox1.Image = Nothing
+            menutravail.PictureBox1.Image = Nothing
             System.GC.Collect()
             If System.IO.File.Exists(fichierdestination) Then
                 Attente(800)
@@ -85,78 +78,74 @@ Partial Public Class replacefile
             taillevoulue.Height = 64
             taillevoulue.Width = 128
             ' The small file is 128 by 64 pixels, a third of each side of the large one.
-            affaire1.PictureBox1.Image = Menu_General.RedimImage(System.Drawing.Bitmap.FromFile(fichiersourceASCnom3), taillevoulue)
-            affaire1.PictureBox1.Image.Save(fichierdestination, System.Drawing.Imaging.ImageFormat.Bmp)
+            menutravail.PictureBox1.Image = Menu_General.RedimImage(System.Drawing.Bitmap.FromFile(fichiersourceASCnom3), taillevoulue)
+            menutravail.PictureBox1.Image.Save(fichierdestination, System.Drawing.Imaging.ImageFormat.Bmp)
             System.GC.Collect()
-            ' The updated images are shown in a fresh Menu_General. affaire1 above only holds the
-            ' resized images while they are saved.
-            Dim affaire2 As New Menu_General
-            Dim forma As String
-            forma = nomconfig.Text & "\" & "0.bmp"
-            affaire2.ascensdown.Enabled = True
-            affaire2.ascensup.Enabled = True
-            affaire2.ascenseur.Enabled = True
-            affaire2.newbuton.Enabled = True
-            affaire2.editbuton.Enabled = True
-            affaire2.downloadbuton.Enabled = True
-            affaire2.downloadbutontot.Enabled = True
-            affaire2.uploadbuton.Enabled = True
-            affaire2.uploadbutontot.Enabled = True
-            affaire2.importimage.Enabled = True
-            affaire2.settingsbuton.Enabled = True
+            ' The updated images are shown in a fresh Menu_General. menutravail above only holds
+            ' the resized images while they are saved.
+            Dim menugeneralvar As New Menu_General
+            menugeneralvar.ascensdown.Enabled = True
+            menugeneralvar.ascensup.Enabled = True
+            menugeneralvar.ascenseur.Enabled = True
+            menugeneralvar.newbuton.Enabled = True
+            menugeneralvar.editbuton.Enabled = True
+            menugeneralvar.downloadbuton.Enabled = True
+            menugeneralvar.downloadbutontot.Enabled = True
+            menugeneralvar.uploadbuton.Enabled = True
+            menugeneralvar.uploadbutontot.Enabled = True
+            menugeneralvar.importimage.Enabled = True
+            menugeneralvar.settingsbuton.Enabled = True
             If System.IO.File.Exists(fichierdestination) = True Then
-                affaire2.chemindossier.Text = nomconfig.Text
-                affaire2.Etage.Text = "Image 01"
+                menugeneralvar.chemindossier.Text = nomconfig.Text
+                menugeneralvar.Etage.Text = "Image 01"
             Else
-                affaire2.chemindossier.Text = nomconfig.Text
+                menugeneralvar.chemindossier.Text = nomconfig.Text
             End If
             ' The dialog is hidden, not closed, before the new main window appears.
             Me.Visible = False
-            affaire2.Visible = True
-            affaire2.Etage.Text = "Image 01"
+            menugeneralvar.Visible = True
+            menugeneralvar.Etage.Text = "Image 01"
             ' The comparison is exact text, trailing backslash included. Only another folder has
             ' its SolriRen.ini read.
-            If affaire2.chemindossier.Text <> "C:\" & cheminprogramme & "\MELBENOR\SolriRen\" Then
+            If menugeneralvar.chemindossier.Text <> "C:\" & cheminprogramme & "\MELBENOR\SolriRen\" Then
                 Dim imagetypeini As String
-                Dim imagetype As String
                 ' The section name is "Image" plus the lift value, without the leading space Str
                 ' adds: value 1 reads section "Image1". A missing key gives "T".
-                RVProc.Get_Private_Profile_String("Image" & Trim(Str(affaire2.ascenseur.Value)), "ImageType", "T", imagetypeini, affaire2.chemindossier.Text & "\SolriRen.ini")
-                imagetype = Mid(imagetypeini, 1, 1) & "-" & Str(Len(imagetypeini))
+                RVProc.Get_Private_Profile_String("Image" & Trim(Str(menugeneralvar.ascenseur.Value)), "ImageType", "T", imagetypeini, menugeneralvar.chemindossier.Text & "\SolriRen.ini")
                 ' Only "B" selects the numbered bitmap files. Any other value, the default "T"
                 ' included, loads Texte1+.bmp and Texte1.bmp.
                 If Trim(imagetypeini) = "B" Then
-                    affaire2.CheckBox1.Checked = False
+                    menugeneralvar.CheckBox1.Checked = False
                     ' 1.bmp is loaded only when 1.bmp and 1+.bmp exist; otherwise 0.bmp is shown
                     ' in both boxes.
                     If System.IO.File.Exists(nomconfig.Text & "\" & "1+.bmp") And System.IO.File.Exists(nomconfig.Text & "\" & "1.bmp") Then
-                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1+.bmp")
-                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1.bmp")
+                        menugeneralvar.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1+.bmp")
+                        menugeneralvar.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "1.bmp")
                     Else
-                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
-                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                        menugeneralvar.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                        menugeneralvar.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
                     End If
                 Else
-                    affaire2.CheckBox1.Checked = True
+                    menugeneralvar.CheckBox1.Checked = True
                     ' Likewise Texte1+.bmp and Texte1.bmp, with 0.bmp in both boxes without them.
                     If System.IO.File.Exists(nomconfig.Text & "\" & "Texte1+.bmp") And System.IO.File.Exists(nomconfig.Text & "\" & "Texte1.bmp") Then
-                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte" & "1" & "+" & ".bmp")
-                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte1.bmp")
+                        menugeneralvar.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte" & "1" & "+" & ".bmp")
+                        menugeneralvar.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "Texte1.bmp")
                     Else
-                        affaire2.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
-                        affaire2.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                        menugeneralvar.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
+                        menugeneralvar.PictureBox1.Image = System.Drawing.Bitmap.FromFile(nomconfig.Text & "\" & "0.bmp")
                     End If
                 End If
             End If
-            affaire2.MenuItem9.Enabled = True
-            affaire2.MenuItem10.Enabled = True
-            affaire2.MenuItem4.Enabled = True
-            affaire2.MenuItem5.Enabled = True
-            affaire2.MenuItem11.Enabled = True
-            affaire2.echange.Visible = True
-            affaire2.imageinit.Visible = True
-            affaire2.Etage.Text = "Image 01"
-            affaire2.fleche3.Visible = False
+            menugeneralvar.MenuItem9.Enabled = True
+            menugeneralvar.MenuItem10.Enabled = True
+            menugeneralvar.MenuItem4.Enabled = True
+            menugeneralvar.MenuItem5.Enabled = True
+            menugeneralvar.MenuItem11.Enabled = True
+            menugeneralvar.echange.Visible = True
+            menugeneralvar.imageinit.Visible = True
+            menugeneralvar.Etage.Text = "Image 01"
+            menugeneralvar.fleche3.Visible = False
             Attente(800)
             MsgBox("Fichier Image Remplacé")
         Else
@@ -165,9 +154,9 @@ Partial Public Class replacefile
     End Sub
 
     Private Sub nerienfaire_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nerienfaire.Click
-        Dim img, img2, img3, valtypestartimini, valtypestartim As String
+        Dim img, img2, img3, valtypestartimini As String
 
-        Dim affaire1 As Menu_General
+        Dim menugeneralvar As Menu_General
         Dim configtemp As String
         Dim cheminconfig2 As String
         Dim Programfiles, Programfiles2, typeos As String
@@ -179,69 +168,68 @@ Partial Public Class replacefile
         Else
             cheminconfig2 = Programfiles2
         End If
-        affaire1 = New Menu_General
+        menugeneralvar = New Menu_General
         configtemp = nomconfig.Text
         ' In the root configuration folder img and img3 stay Nothing, so the File.Exists test
         ' below fails and 0.bmp is shown in both boxes.
         If nomconfig.Text <> "C:\" & cheminconfig2 & "\MELBENOR\SolriRen\" Then
-            RVProc.Get_Private_Profile_String("Image" & Trim(Str(affaire1.ascenseur.Value)), "ImageType", "T", valtypestartimini, nomconfig.Text & "\SolriRen.ini")
-            valtypestartim = Mid(valtypestartimini, 1, 1) & "-" & Str(Len(valtypestartimini))
+            RVProc.Get_Private_Profile_String("Image" & Trim(Str(menugeneralvar.ascenseur.Value)), "ImageType", "T", valtypestartimini, nomconfig.Text & "\SolriRen.ini")
             If Trim(valtypestartimini) = "B" Then
-                affaire1.CheckBox1.Checked = False
+                menugeneralvar.CheckBox1.Checked = False
                 If System.IO.File.Exists(nomconfig.Text & "\" & "1+.bmp") Then
                     ' Here the value is joined with &, which adds no space: value 2 gives "2+.bmp"
                     ' and "2.bmp".
-                    img = configtemp & "\" & affaire1.ascenseur.Value & "+" & ".bmp"
-                    img3 = configtemp & "\" & affaire1.ascenseur.Value & ".bmp"
+                    img = configtemp & "\" & menugeneralvar.ascenseur.Value & "+" & ".bmp"
+                    img3 = configtemp & "\" & menugeneralvar.ascenseur.Value & ".bmp"
                 Else
                     img = configtemp & "\" & "0" & ".bmp"
                     img3 = configtemp & "\" & "0" & ".bmp"
                 End If
             Else
-                affaire1.CheckBox1.Checked = True
-                img = configtemp & "\" & "Texte" & affaire1.ascenseur.Value & "+" & ".bmp"
-                img3 = configtemp & "\" & "Texte" & affaire1.ascenseur.Value & ".bmp"
+                menugeneralvar.CheckBox1.Checked = True
+                img = configtemp & "\" & "Texte" & menugeneralvar.ascenseur.Value & "+" & ".bmp"
+                img3 = configtemp & "\" & "Texte" & menugeneralvar.ascenseur.Value & ".bmp"
             End If
         End If
         img2 = configtemp & "\" & "0" & ".bmp"
-        affaire1.ascensdown.Enabled = True
-        affaire1.ascensup.Enabled = True
-        affaire1.ascenseur.Enabled = True
-        affaire1.newbuton.Enabled = True
-        affaire1.editbuton.Enabled = True
-        affaire1.downloadbuton.Enabled = True
-        affaire1.downloadbutontot.Enabled = True
-        affaire1.uploadbuton.Enabled = True
-        affaire1.uploadbutontot.Enabled = True
-        affaire1.importimage.Enabled = True
-        affaire1.settingsbuton.Enabled = True
+        menugeneralvar.ascensdown.Enabled = True
+        menugeneralvar.ascensup.Enabled = True
+        menugeneralvar.ascenseur.Enabled = True
+        menugeneralvar.newbuton.Enabled = True
+        menugeneralvar.editbuton.Enabled = True
+        menugeneralvar.downloadbuton.Enabled = True
+        menugeneralvar.downloadbutontot.Enabled = True
+        menugeneralvar.uploadbuton.Enabled = True
+        menugeneralvar.uploadbutontot.Enabled = True
+        menugeneralvar.importimage.Enabled = True
+        menugeneralvar.settingsbuton.Enabled = True
         ' Both files are tested, since FromFile throws on an absent file.
         If System.IO.File.Exists(img) = True And System.IO.File.Exists(img3) = True Then
-            affaire1.chemindossier.Text = configtemp
-            affaire1.ImagePrincipale.Image = Nothing
-            affaire1.PictureBox1.Image = Nothing
-            affaire1.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img)
-            affaire1.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img3)
-            affaire1.Etage.Text = "Image 01"
+            menugeneralvar.chemindossier.Text = configtemp
+            menugeneralvar.ImagePrincipale.Image = Nothing
+            menugeneralvar.PictureBox1.Image = Nothing
+            menugeneralvar.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img)
+            menugeneralvar.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img3)
+            menugeneralvar.Etage.Text = "Image 01"
         Else
-            affaire1.chemindossier.Text = configtemp
-            affaire1.ImagePrincipale.Image = Nothing
-            affaire1.PictureBox1.Image = Nothing
-            affaire1.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img2)
-            affaire1.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img2)
-            affaire1.Etage.Text = "Image 01"
+            menugeneralvar.chemindossier.Text = configtemp
+            menugeneralvar.ImagePrincipale.Image = Nothing
+            menugeneralvar.PictureBox1.Image = Nothing
+            menugeneralvar.ImagePrincipale.Image = System.Drawing.Bitmap.FromFile(img2)
+            menugeneralvar.PictureBox1.Image = System.Drawing.Bitmap.FromFile(img2)
+            menugeneralvar.Etage.Text = "Image 01"
         End If
         Me.Visible = False
-        affaire1.Visible = True
-        affaire1.Etage.Text = "Image 01"
-        affaire1.echange.Visible = True
-        affaire1.imageinit.Visible = True
-        affaire1.MenuItem9.Enabled = True
-        affaire1.MenuItem10.Enabled = True
-        affaire1.MenuItem4.Enabled = True
-        affaire1.MenuItem5.Enabled = True
-        affaire1.MenuItem11.Enabled = True
-        affaire1.fleche3.Visible = False
+        menugeneralvar.Visible = True
+        menugeneralvar.Etage.Text = "Image 01"
+        menugeneralvar.echange.Visible = True
+        menugeneralvar.imageinit.Visible = True
+        menugeneralvar.MenuItem9.Enabled = True
+        menugeneralvar.MenuItem10.Enabled = True
+        menugeneralvar.MenuItem4.Enabled = True
+        menugeneralvar.MenuItem5.Enabled = True
+        menugeneralvar.MenuItem11.Enabled = True
+        menugeneralvar.fleche3.Visible = False
     End Sub
     Private Sub replacefile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'ce code extrait permet d'extraire tous les noms de fichier contenu
