@@ -113,7 +113,6 @@ Public Class Bibliotheque
         End If
 
 
-        Dim paramètres As New paramètres
         Me.Visible = False
         Menu_General.Visible = True
 

@@ -17,10 +17,9 @@ Public Class nouvconf
     ''' disk.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim fica As New nouvconf
-        Dim fic As New Menu_General
+        Dim menugeneralvar As New Menu_General
         Me.Visible = False
-        fic.Visible = True
+        menugeneralvar.Visible = True
     End Sub
 
     Public Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
@@ -44,10 +43,8 @@ Public Class nouvconf
             OSversiondef = Prog_Filesx86
         End If
 
-        Dim fichierconfig As New System.Windows.Forms.OpenFileDialog
-        Dim nouvconfig As New nouvconf
-        Dim SolriRen As New replacedirectory
-        Dim Cancel As New Menu_General
+        Dim remplacement As New replacedirectory
+        Dim menugeneralvar As New Menu_General
         Dim mypathconfig As String
 
         ' The name is used exactly as typed and becomes the last folder of the configuration path.
@@ -69,8 +66,8 @@ Public Class nouvconf
             If System.IO.Directory.Exists(SolriRen_Conf_dir) = True Then
                 MsgBox(SolriRen_Conf_dir & " Existe Déjà")
                 mypathconfig = nomconfig.Text
-                SolriRen.Visible = True
-                SolriRen.nomconfig.Text = mypathconfig
+                remplacement.Visible = True
+                remplacement.nomconfig.Text = mypathconfig
                 Me.Visible = False
                 Exit Sub
             End If
@@ -212,7 +209,7 @@ Public Class nouvconf
             Me.Visible = False
             ' A new Menu_General instance is shown. This form is hidden rather than closed, so it
             ' stays in memory.
-            Cancel.Visible = True
+            menugeneralvar.Visible = True
 
         Catch ex As Exception
             MsgBox("Impossible de créer le dossier " & SolriRen_Conf_dir)

@@ -38,7 +38,6 @@ Partial Public Class replacedirectory
             'seven
         End If
         'on copie le dossier de configuration par défaut dans le nouveau répertoire
-        Dim opedialog As New OpenFileDialog
         Dim repld As New nouvconf
         test = repld.nomconfig.Text
         repertoire = "C:\" + doss + "\MELBENOR\SolriRen\"
