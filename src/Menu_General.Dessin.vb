@@ -65,31 +65,26 @@ Partial Public Class Menu_General
             End If
             ' PreviousPoint is one field shared by every tool. Here it is the start of the first
             ' pencil segment.
-            Dim myPoint As New Point(e.X, e.Y)
-            PreviousPoint = myPoint
+            PreviousPoint = New Point(e.X, e.Y)
         End If
         If editline2.Visible = True Then
             'si mode "Droite"
             ImagePrincipale.Cursor = Cursors.Cross
-            Dim myPoint As New Point(e.X, e.Y)
-            PreviousPoint = myPoint
+            PreviousPoint = New Point(e.X, e.Y)
         End If
         If editemptyrectangle2.Visible = True Then
             'si mode "Rectangle vide"
             ImagePrincipale.Cursor = Cursors.Cross
-            Dim myPoint As New Point(e.X, e.Y)
-            PreviousPoint = myPoint
+            PreviousPoint = New Point(e.X, e.Y)
         End If
         If editemptyrectangle1.Visible = True Then
             ImagePrincipale.Cursor = Cursors.Cross
-            Dim myPoint As New Point(e.X, e.Y)
-            PreviousPoint = myPoint
+            PreviousPoint = New Point(e.X, e.Y)
         End If
         If editemptycircle2.Visible = True Then
             'si mode "Cercle vide"
             ImagePrincipale.Cursor = Cursors.Cross
-            Dim myPoint As New Point(e.X, e.Y)
-            PreviousPoint = myPoint
+            PreviousPoint = New Point(e.X, e.Y)
         End If
         ' The fill runs at mouse down, not at mouse up. The cursor file is opened by a relative
         ' name, so it is looked up in the current working directory.
@@ -115,7 +110,7 @@ Partial Public Class Menu_General
                     'Mise en mémoire virtuelle du pinceau
                     hBrush = SelectObject(hdc1, hBrush)
                     'Utilisation du pinceau et creation de l'objet graphique remplissage
-                    ExtFloodFill(hdc1, e.X, e.Y, 16777215, 1)
+                    ExtFloodFill(hdc1, e.X, e.Y, 16777215, FLOODFILLSURFACE)
                     'Suppression du pinceau en mémoire pour éviter fuites
                     DeleteObject(SelectObject(hdc1, hBrush))
                     RVProc.Attente(200)
@@ -132,7 +127,7 @@ Partial Public Class Menu_General
                     'Mise en mémoire virtuelle du pinceau
                     hBrush = SelectObject(hdc1, hBrush)
                     'Utilisation du pinceau et creation de l'objet graphique remplissage
-                    ExtFloodFill(hdc1, e.X, e.Y, 0, 1)
+                    ExtFloodFill(hdc1, e.X, e.Y, 0, FLOODFILLSURFACE)
                     'Suppression du pinceau en mémoire pour éviter fuites
                     DeleteObject(SelectObject(hdc1, hBrush))
                     RVProc.Attente(200)

@@ -51,7 +51,7 @@ Module RVProc
         Dim DateFin As Date
 
         DateFin = Now
-        DateFin = DateFin.AddMilliseconds(1 * Duree)
+        DateFin = DateFin.AddMilliseconds(Duree)
 
         ' This is a busy wait that holds the thread and the processor. With zero or a negative
         ' duration it checks once and returns.
