@@ -301,29 +301,18 @@ Partial Public Class Menu_General
     ''' both bitmaps, and source is not disposed here.
     ''' </summary>
     Public Shared Function RedimImage(ByVal source As Bitmap, ByVal nouvelleTaille As Size) As Bitmap
+        Dim VersionSysteme As String
+
         ' Création d'une image vierge aux dimensions de l'original
-        Dim NomSys As String
-        Dim NomSys1 As String
-        Dim Winsys, Winsys1 As String
-
-        Winsys = "Program Files"
-        Winsys1 = "Program Files"
-
-
         Dim Resultat As New Bitmap(nouvelleTaille.Width, nouvelleTaille.Height)
         Dim graphique As Graphics = Graphics.FromImage(Resultat)
 
-        NomSys1 = System.Environment.OSVersion.ToString
+        VersionSysteme = System.Environment.OSVersion.ToString
         ' OSVersion.ToString begins with the platform and version, so the first 24 characters pick
         ' out NT 5.1 exactly.
-        If Mid(NomSys1, 1, 24) = "Microsoft Windows NT 5.1" Then
-            NomSys = Winsys
-
+        If Mid(VersionSysteme, 1, 24) = "Microsoft Windows NT 5.1" Then
             graphique.DrawImage(source, New Rectangle(New Point(0, 0), nouvelleTaille))
-
         Else
-            NomSys = Winsys1
-
             ' On every other version the drawing is offset by one pixel up and left. The top row
             ' and left column of source then fall outside the result.
             graphique.DrawImage(source, New Rectangle(New Point(-1, -1), nouvelleTaille))

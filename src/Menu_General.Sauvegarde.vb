@@ -214,11 +214,11 @@ Partial Public Class Menu_General
 
     End Sub
 
-    Public Shared Sub TestColor1(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande1(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
 
 
     End Sub
-    Public Shared Sub TestColor2(ByRef bmp As Bitmap, ByRef chemintableau As String, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande2(ByRef bmp As Bitmap, ByRef chemintableau As String, ByRef line1 As Integer, ByVal line2 As Integer)
 
 
     End Sub
@@ -228,7 +228,7 @@ Partial Public Class Menu_General
     ''' 0 and count as white. line1+7 must stay within the bitmap height and at most 64. The array
     ''' is new on each call, so nothing carries over between bands.
     ''' </summary>
-    Public Shared Sub TestColor3(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande3(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
         Dim couleur As Color
         Dim rep As String
 
@@ -321,9 +321,9 @@ Partial Public Class Menu_General
 
     End Sub
     ''' <summary>
-    ''' Same band packing as TestColor3, appending to tableau4.bin.
+    ''' Same band packing as EcrireBande3, appending to tableau4.bin.
     ''' </summary>
-    Public Shared Sub TestColor4(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande4(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
         Dim couleur As Color
         Dim rep As String
 
@@ -398,9 +398,9 @@ Partial Public Class Menu_General
 
     End Sub
     ''' <summary>
-    ''' Same band packing as TestColor3, appending to tableau5.bin.
+    ''' Same band packing as EcrireBande3, appending to tableau5.bin.
     ''' </summary>
-    Public Shared Sub TestColor5(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande5(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
         Dim couleur As Color
         Dim rep As String
 
@@ -475,9 +475,9 @@ Partial Public Class Menu_General
 
     End Sub
     ''' <summary>
-    ''' Same band packing as TestColor3, appending to tableau6.bin.
+    ''' Same band packing as EcrireBande3, appending to tableau6.bin.
     ''' </summary>
-    Public Shared Sub TestColor6(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande6(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
         Dim couleur As Color
         Dim rep As String
 
@@ -554,9 +554,9 @@ Partial Public Class Menu_General
 
 
     ''' <summary>
-    ''' Same band packing as TestColor3, appending to tableau7.bin.
+    ''' Same band packing as EcrireBande3, appending to tableau7.bin.
     ''' </summary>
-    Public Shared Sub TestColor7(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande7(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
         Dim couleur As Color
         Dim rep As String
 
@@ -631,9 +631,9 @@ Partial Public Class Menu_General
 
     End Sub
     ''' <summary>
-    ''' Same band packing as TestColor3, appending to tableau8.bin.
+    ''' Same band packing as EcrireBande3, appending to tableau8.bin.
     ''' </summary>
-    Public Shared Sub TestColor8(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
+    Public Shared Sub EcrireBande8(ByRef bmp As Bitmap, ByRef line1 As Integer, ByVal line2 As Integer)
         Dim couleur As Color
         Dim rep As String
 
