@@ -106,36 +106,21 @@ Partial Public Class Menu_General
                 If i = 68 Then i = i + 1
                 If i = 69 Then i = i + 1
 
-                Dim c As String
-                Dim y As String
-                RVProc.Get_Private_Profile_String("General", "NbImage", 77, c, chemindossier.Text$ + "\SolriRen.ini")
+                Dim ImageType As String
                 ' Str puts a leading space before a positive number, so Trim is needed: for image
                 ' 5 the section is "Image5", not "Image 5". A missing key yields "T", the text
                 ' case.
-                RVProc.Get_Private_Profile_String("Image" + Trim(Str(i)), "ImageType", "T", y, chemindossier.Text$ + "\SolriRen.ini")
-
-                Dim lengthtextimage As String
-
-                ' Worked value: for y = "B" this gives "B- 1", the space coming from Str.
-                lengthtextimage = Mid(y, 1, 1) + "-" + Str(Len(y))
+                RVProc.Get_Private_Profile_String("Image" + Trim(Str(i)), "ImageType", "T", ImageType, chemindossier.Text$ + "\SolriRen.ini")
 
                 Dim MonFichier As String
-                Dim MonFichierplus As String
-                Dim MonFichiervide As String
 
                 ' Only "B" selects the plain file name. Any other type, including the default "T",
                 ' selects the Texte prefix; for example, image 12 of type T reads Texte12.bmp.
-                If Trim(y) = "B" Then
+                If Trim(ImageType) = "B" Then
                     MonFichier$ = chemindossier.Text & "\" & i & ".bmp"
-                    MonFichierplus = chemindossier.Text & "\" & i & "+" & ".bmp"
                 Else
                     MonFichier$ = chemindossier.Text & "\Texte" & i & ".bmp"
-                    MonFichierplus = chemindossier.Text & "\Texte" & i & "+" & ".bmp"
                 End If
-
-                MonFichiervide$ = chemindossier.Text & "\0.bmp"
-                Dim curdir As String 'créé curdir dans lequel on va travailler
-                curdir = Directory.GetCurrentDirectory
 
                 'générer un fichier binaire en sortie
                 Dim Ligne As String
@@ -143,7 +128,7 @@ Partial Public Class Menu_General
                 Dim buffer As String
 
                 Dim Variable As Integer
-                Dim syslangue As String
+                Dim RepProgrammes As String
                 ' An image whose file is missing is skipped without notice. No band files are
                 ' rewritten and nothing is sent for that number.
                 If File.Exists(MonFichier$) = True Then
@@ -162,21 +147,21 @@ Partial Public Class Menu_General
                     ' Both branches pick "Program Files", so the output folder is the same on
                     ' every Windows version.
                     If Microsoft.VisualBasic.Left(OSVersion, 24) = "Microsoft Windows NT 5.1" Then
-                        syslangue = systemroot
+                        RepProgrammes = systemroot
                     Else
-                        syslangue = systemroot2
+                        RepProgrammes = systemroot2
                     End If
                     ' Fixed output paths on drive C, one file per band: rows 0 to 7 go to
                     ' tableau1.bin, up to rows 56 to 63 in tableau8.bin. They are rewritten for
                     ' each image, so after the loop they hold only the last image processed.
-                    Dim file1 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau1.bin" 'création du binaire de sortie
-                    Dim file2 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau2.bin"
-                    Dim file3 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau3.bin"
-                    Dim file4 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau4.bin"
-                    Dim file5 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau5.bin"
-                    Dim file6 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau6.bin"
-                    Dim file7 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau7.bin"
-                    Dim file8 As String = "C:\" & syslangue & "\MELBENOR\SolriRen\tableau8.bin"
+                    Dim file1 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau1.bin" 'création du binaire de sortie
+                    Dim file2 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau2.bin"
+                    Dim file3 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau3.bin"
+                    Dim file4 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau4.bin"
+                    Dim file5 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau5.bin"
+                    Dim file6 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau6.bin"
+                    Dim file7 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau7.bin"
+                    Dim file8 As String = "C:\" & RepProgrammes & "\MELBENOR\SolriRen\tableau8.bin"
                     ' The writers below append, so without these deletes each file would keep the
                     ' bands of earlier images. File.Delete ignores a missing file but throws when
                     ' the folder is missing. That exception ends in the outer Catch and its port
