@@ -8,15 +8,12 @@ Partial Public Class Menu_General
     ''' the page bitmaps from the folder.
     ''' </summary>
     Private Sub ascensup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ascensup.Click
-        Dim chemindossiersup, chemineffacesup, cheminimgsup, changebgremove As String
+        Dim chemineffacesup, cheminimgsup, changebgremove As String
         Dim chemindossiersupx, changebgremovex As String
-        Dim informrep As String
-        Dim controle As String
         Dim test As String
         If ascenseur.Value <> 77 Then
             ascenseur.Value = ascenseur.Value + 1
             Etage.Text = "Image " & ascenseur.Value
-            chemindossiersup = Directory.GetCurrentDirectory
             ' Save stays disabled unless the page turns out to be a bitmap page.
             editsave.Enabled = False
 
@@ -38,11 +35,9 @@ Partial Public Class Menu_General
             chemindossiersupx = Me.chemindossier.Text & "\" & "Texte" & ascenseur.Value & ".bmp"
             changebgremovex = Me.chemindossier.Text & "\" & "Texte" & ascenseur.Value & "+.bmp"
 
-            Call RVProc.Get_Private_Profile_String("General", "NbImage", 77, informrep, Me.chemindossier.Text & "\" & "SolriRen.ini")
             ' Str puts a leading space before positive numbers, so Trim is needed to get the
             ' section "Image5" rather than "Image 5".
             Call RVProc.Get_Private_Profile_String("Image" & Trim(Str(ascenseur.Value)), "ImageType", "T", test, Me.chemindossier.Text & "\" & "SolriRen.ini")
-            controle = Mid(test, 1, 1) & "-" & Str(Len(test))
             ' Only a value that trims to exactly "B" selects the bitmap branch; any other value is
             ' handled as a text page.
             If Trim(test) = "B" Then
@@ -110,16 +105,13 @@ Partial Public Class Menu_General
     ''' has to be made in both handlers.
     ''' </summary>
     Private Sub ascensdown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ascensdown.Click
-        Dim cheminimgdown, chemineffacedown, cheminimg, changebgremove As String
+        Dim chemineffacedown, cheminimg, changebgremove As String
         Dim chemindossiersupx, changebgremovex As String
-        Dim informrep As String
-        Dim controle As String
         Dim test As String
         If ascenseur.Value <> 1 Then
             ascenseur.Value = ascenseur.Value - 1
             Etage.Text = "Image " & ascenseur.Value
 
-            cheminimgdown = Directory.GetCurrentDirectory
 
             editsave.Enabled = False
 
@@ -136,9 +128,7 @@ Partial Public Class Menu_General
             chemindossiersupx = Me.chemindossier.Text & "\" & "Texte" & ascenseur.Value & ".bmp"
             changebgremovex = Me.chemindossier.Text & "\" & "Texte" & ascenseur.Value & "+.bmp"
 
-            Call RVProc.Get_Private_Profile_String("General", "NbImage", 77, informrep, Me.chemindossier.Text & "\" & "SolriRen.ini")
             Call RVProc.Get_Private_Profile_String("Image" & Trim(Str(ascenseur.Value)), "ImageType", "T", test, Me.chemindossier.Text & "\" & "SolriRen.ini")
-            controle = Mid(test, 1, 1) & "-" & Str(Len(test))
             If Trim(test) = "B" Then
 
                 CheckBox1.Checked = False
