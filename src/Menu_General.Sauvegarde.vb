@@ -85,8 +85,7 @@ Partial Public Class Menu_General
         ' The button stays disabled until the end, so it cannot be clicked again while the files
         ' are being deleted and rewritten.
         editsave.Enabled = False
-        Dim ch1, ch2, filepath1, filepath2 As String
-        Dim ImageBase As Bitmap
+        Dim ch2, filepath1, filepath2 As String
         Dim captureX As ScreenCapture
         Dim nomimage As String
         Dim largeur As Integer
@@ -105,10 +104,7 @@ Partial Public Class Menu_General
 
         End If
 
-        ch1 = System.IO.Directory.GetCurrentDirectory
         captureX = New ScreenCapture
-        ImageBase = New Bitmap(captureX.CaptureWindow(Me.Handle))
-        ch1 = System.IO.Directory.GetCurrentDirectory
         ' A new picture is 128 wide. An existing one keeps its current width, so a picture 96 wide
         ' stays 96 wide after it is saved again.
         If System.IO.File.Exists(filepath1) = False Then
