@@ -412,7 +412,7 @@ Partial Public Class Menu_General
     End Function
 
     'Gestions diverses/visibilité des autres menus (edit/aide/historique) 
-    Public Sub editpencil1_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles editpencil1.Click
+    Public Sub editpencil1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editpencil1.Click
         ' Selects the pencil. Its "2" button shows and every other tool goes back to its "1"
         ' button, which is how the mouse handlers tell which tool is selected. Each "1" handler
         ' below follows the same pattern for its own tool.
