@@ -17,7 +17,6 @@ Partial Public Class replacefile
         Dim fichiersourceASC, fichierdestination, fichierdestination2, fichiersourceASCnom3 As String
         Dim menutravail As Menu_General
         Dim taillevoulue As System.Drawing.Size
-        Dim Fichier_Dialog As OpenFileDialog
         Dim Programfiles, Programfiles2, typeos, cheminprogramme As String
         Programfiles = "Program Files"
         Programfiles2 = "Program Files"
@@ -29,7 +28,6 @@ Partial Public Class replacefile
         Else
             cheminprogramme = Programfiles2
         End If
-        Fichier_Dialog = New OpenFileDialog()
         menutravail = New Menu_General
         ' With an empty path the warning is shown but the handler goes on. fichiersourceASC stays
         ' Nothing, File.Exists returns False for it, and the "Pas d'image à importer" message
