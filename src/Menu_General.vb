@@ -42,14 +42,6 @@ Partial Public Class Menu_General
     ''' desktop, not only this window.
     ''' </summary>
     Private Const OCR_NORMAL As Integer = 32512
-    Private NbrPtsA, NbrPtsB As Object
-    ''' <summary>
-    ''' Two-dimensional arrays that stay Nothing until they are ReDim'd.
-    ''' </summary>
-    Private TabloA(,), TabloB(,) As Integer
-    Private varAntiRappel As Boolean
-    Private CoulFondZone As Color
-    Private xx, yy, t, tt As Object
 
     ''' <summary>
     ''' Fill type for ExtFloodFill. A value of 1 fills the connected area that has exactly crColor
